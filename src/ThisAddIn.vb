@@ -15,11 +15,16 @@ Partial Public NotInheritable Class ThisAddIn
     Private ReadOnly frmLicenciaUso As New ExcelAddIn1.frmLicenciaUso
     Private ReadOnly formActivacion As New ExcelAddIn1.FrmActivacion
 
+    Private Sub ThisAddIn_Startup() Handles Me.Startup
+        ExcelCommandBars = Application.CommandBars
+        CrearPanelParaVentana(Application.ActiveWindow)
+    End Sub
+
     ''' <summary>
     ''' This can fire very often, and each time it refreshes the active workbook's pane. Errors are
     ''' only logged, so a failing refresh never interrupts Excel.
     ''' </summary>
-    Private Sub ExcelCommandBars_OnUpdate()
+    Private Sub ExcelCommandBars_OnUpdate() Handles ExcelCommandBars.OnUpdate
 
         Try
 
@@ -37,7 +42,7 @@ Partial Public NotInheritable Class ThisAddIn
 #Region "Gestión Aislada de Paneles (CTP)"
 
     ' 1. Instanciar automáticamente en Ventanas Nuevas
-    Private Sub Application_NewWorkbook(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook)
+    Private Sub Application_NewWorkbook(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook) Handles Application.NewWorkbook
         Dim ventanaActual As Microsoft.Office.Interop.Excel.Window = Application.ActiveWindow
         ' A pane is created only when the active window belongs to the new workbook. Otherwise
         ' this event adds nothing.
@@ -46,7 +51,7 @@ Partial Public NotInheritable Class ThisAddIn
         End If
     End Sub
 
-    Private Sub Application_WorkbookOpen(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook)
+    Private Sub Application_WorkbookOpen(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook) Handles Application.WorkbookOpen
         ' Panes are created for the first window only. A workbook opened without windows falls
         ' back to the active window if that window belongs to it.
         If Wb.Windows.Count > 0 Then
@@ -60,7 +65,7 @@ Partial Public NotInheritable Class ThisAddIn
     End Sub
 
     ' 2. Sincronizar la Cinta de opciones al cambiar de ventana
-    Private Sub Application_WindowActivate(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByVal Wn As Microsoft.Office.Interop.Excel.Window)
+    Private Sub Application_WindowActivate(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByVal Wn As Microsoft.Office.Interop.Excel.Window) Handles Application.WindowActivate
         ' If the active window has no registered pane, the ribbon button keeps its previous state.
         Dim panelActivo = ObtenerPanelDeVentanaActiva()
         If panelActivo IsNot Nothing Then
@@ -156,7 +161,7 @@ Partial Public NotInheritable Class ThisAddIn
         Return Nothing 'Evitar crasheos silenciosos
     End Function
 
-    Private Sub Application_WorkbookBeforeClose(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByRef Cancel As Boolean)
+    Private Sub Application_WorkbookBeforeClose(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByRef Cancel As Boolean) Handles Application.WorkbookBeforeClose
         Try
             ' This loops over the workbook's windows rather than the dictionary, so removing
             ' entries from travelPanes inside the loop is allowed. Cancel is never set, so this
@@ -198,12 +203,12 @@ Partial Public NotInheritable Class ThisAddIn
     End Sub
 
     ' Sincronizadores de Hojas Nativas
-    Private Sub Application_WorkbookNewSheet(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByVal Sh As Object)
+    Private Sub Application_WorkbookNewSheet(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByVal Sh As Object) Handles Application.WorkbookNewSheet
         ActualizarPanelDeLibroEspecifico(Wb)
     End Sub
 
 
-    Private Sub Application_SheetBeforeDelete(ByVal Sh As Object)
+    Private Sub Application_SheetBeforeDelete(ByVal Sh As Object) Handles Application.SheetBeforeDelete
         Try
             If Sh IsNot Nothing AndAlso TypeOf Sh Is Microsoft.Office.Interop.Excel.Worksheet Then
                 Dim ws As Microsoft.Office.Interop.Excel.Worksheet = CType(Sh, Microsoft.Office.Interop.Excel.Worksheet)
@@ -258,13 +263,13 @@ Partial Public NotInheritable Class ThisAddIn
 
 
     ' Sincronizadores de Hojas Nativas
-    Private Sub Application_SheetDeactivate(Sh As Object)
+    Private Sub Application_SheetDeactivate(Sh As Object) Handles Application.SheetDeactivate
         ' Both deactivation and activation go through the same filter, so the pane refreshes on
         ' leaving a sheet as well as on entering one, but only while Funciones.RecargarHojasOnClic
         ' is True.
         ActualizarDesdeObjetoHoja(Sh)
     End Sub
-    Private Sub Application_SheetActivate(Sh As Object)
+    Private Sub Application_SheetActivate(Sh As Object) Handles Application.SheetActivate
         ActualizarDesdeObjetoHoja(Sh)
     End Sub
 

@@ -29,6 +29,8 @@ Namespace Microsoft.Office.Interop.Excel
         Public Event SheetBeforeDelete(Sh As Object)
         Public Event SheetActivate(Sh As Object)
         Public Event SheetDeactivate(Sh As Object)
+        ''' <summary>Para el programa anfitrión: una ventana nueva, antes de NewWorkbook o WorkbookOpen.</summary>
+        Public Event VentanaAbierta(Wn As Window)
 
         Public ReadOnly Property Workbooks As New Workbooks(Me)
         Public ReadOnly Property CommandBars As New Microsoft.Office.Core.CommandBars()
@@ -58,6 +60,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         Friend Sub AlCrearLibro(Wb As Workbook, abierto As Boolean)
             ventanaActiva = Wb.Windows(1)
+            RaiseEvent VentanaAbierta(ventanaActiva)
             If Not EnableEvents Then Return
             If abierto Then
                 RaiseEvent WorkbookOpen(Wb)

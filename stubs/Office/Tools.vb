@@ -243,8 +243,12 @@ Namespace Microsoft.Office.Tools.Excel
     Public Class ApplicationFactory
         Private ReadOnly fabricaCintas As New Microsoft.Office.Tools.Ribbon.RibbonFactory()
 
+        ''' <summary>Los paneles del complemento, que el programa anfitrión muestra junto a cada ventana.</summary>
+        Public ReadOnly Property Paneles As Microsoft.Office.Tools.CustomTaskPaneCollection
+
         Public Function CreateCustomTaskPaneCollection(host As Object, hostItem As Object, primaryCookie As String, identifier As String, container As Object) As Microsoft.Office.Tools.CustomTaskPaneCollection
-            Return New Microsoft.Office.Tools.CustomTaskPaneCollection()
+            _Paneles = New Microsoft.Office.Tools.CustomTaskPaneCollection()
+            Return _Paneles
         End Function
 
         Public Function CreateSmartTagCollection(host As Object, hostItem As Object, primaryCookie As String, identifier As String, container As Object) As Microsoft.Office.Tools.SmartTagCollection

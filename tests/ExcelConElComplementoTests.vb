@@ -1,0 +1,129 @@
+' J1, J2, J3, J5, J17 y J18: el complemento cargado en el Excel sustituto, usado como lo usa el usuario.
+Imports Microsoft.Win32
+
+Public Class ExcelConElComplementoTests
+
+    Private Shared ReadOnly Property Ajustes As Global.ExcelAddIn1.My.MySettings
+        Get
+            Return Global.ExcelAddIn1.My.MySettings.Default
+        End Get
+    End Property
+
+    Private Shared ReadOnly Property Cinta As Microsoft.Office.Tools.Ribbon.RibbonToggleButton
+        Get
+            Return Globals.Ribbons.MiRibbon.btnMostrarOcultar
+        End Get
+    End Property
+
+    Private Shared Function Textos(nodos As TreeNodeCollection) As String()
+        Return nodos.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub AlArrancarHayUnPanelParaLaVentanaActivaYLaCintaEstaMarcada()
+        Using excel = IniciarExcel()
+            Assert.True(Globals.ThisAddIn.ObtenerPanelDeVentanaActiva().Visible)
+            Assert.Equal({"Hoja1", "Hoja2", "Hoja3"}, Textos(PanelActivo().TreeView1.Nodes(0).Nodes))
+            Assert.True(Cinta.Checked)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LaCintaOcultaYMuestraElPanelDeLaVentanaActivaOAvisaQueNoHayPanel()
+        Using excel = IniciarExcel()
+            Dim boton = VentanaActiva(excel).BotonCinta("PRIRONOR Sheet Manager")
+            boton.PerformClick()
+            Assert.False(Globals.ThisAddIn.ObtenerPanelDeVentanaActiva().Visible)
+            boton.PerformClick()
+            Assert.True(Globals.ThisAddIn.ObtenerPanelDeVentanaActiva().Visible)
+
+            ' Un libro abierto con los eventos desactivados no recibe panel.
+            excel.Aplicacion.EnableEvents = False
+            VentanaActiva(excel).ItemNuevoLibro.PerformClick()
+            excel.Aplicacion.EnableEvents = True
+            Dim respuestas As New Respondedor(DialogResult.OK)
+            Using respuestas
+                VentanaActiva(excel).BotonCinta("PRIRONOR Sheet Manager").PerformClick()
+            End Using
+            Assert.Equal({"No se encontró un panel para esta ventana."}, respuestas.Mensajes)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CadaVentanaTieneSuPanelYLaCintaSigueAlPanelDeLaVentanaActiva()
+        Using excel = IniciarExcel()
+            Dim primera = VentanaActiva(excel)
+            primera.ItemNuevoLibro.PerformClick()
+            Procesar()
+            Dim segunda = VentanaActiva(excel)
+            Dim panelSegunda = Globals.ThisAddIn.ObtenerPanelDeVentanaActiva()
+            Assert.NotSame(primera, segunda)
+            Assert.Equal(2, Globals.ThisAddIn.CustomTaskPanes.Count)
+            Assert.Same(segunda.Ventana, panelSegunda.Window)
+
+            segunda.Marcos(panelSegunda).BotonCerrar.PerformClick()
+            Assert.False(Cinta.Checked)
+
+            ActivarVentana(primera)
+            Assert.True(Cinta.Checked)
+
+            segunda.ItemCerrarLibro.PerformClick()
+            Procesar()
+            Assert.Equal(1, Globals.ThisAddIn.CustomTaskPanes.Count)
+            Assert.False(excel.Ventanas.ContainsKey(segunda.Ventana))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnClicEnUnaHojaDelArbolLaActivaEnExcel()
+        Using excel = IniciarExcel()
+            ClicEnNodo(PanelActivo().TreeView1.Nodes(0).Nodes(2), MouseButtons.Left)
+            Assert.Equal("Hoja3", CType(excel.Aplicacion.ActiveWorkbook.ActiveSheet, Excel.Worksheet).Name)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LaGeometriaDelPanelSeGuardaYElPanelSiguienteLaRecupera()
+        Using excel = IniciarExcel()
+            Dim marco = VentanaActiva(excel).Marcos(Globals.ThisAddIn.ObtenerPanelDeVentanaActiva())
+            marco.ArrastrarSeparador(-50, 0)
+            Assert.Equal(440, Ajustes.TaskPaneWidth)
+            marco.ItemsPosicion(Microsoft.Office.Core.MsoCTPDockPosition.msoCTPDockPositionLeft).PerformClick()
+            Assert.Equal(0, Ajustes.TaskPaneDockPosition)
+
+            VentanaActiva(excel).ItemNuevoLibro.PerformClick()
+            Procesar()
+            Dim nuevo = Globals.ThisAddIn.ObtenerPanelDeVentanaActiva()
+            Assert.Equal(Microsoft.Office.Core.MsoCTPDockPosition.msoCTPDockPositionLeft, nuevo.DockPosition)
+            Assert.Equal(440, nuevo.Width)
+
+            Ajustes.TaskPaneDockPosition = Microsoft.Office.Core.MsoCTPDockPosition.msoCTPDockPositionFloating
+            Ajustes.TaskPaneFloatingLeft = 120
+            Ajustes.TaskPaneFloatingTop = 80
+            VentanaActiva(excel).ItemNuevoLibro.PerformClick()
+            Procesar()
+            Dim flotante = Globals.ThisAddIn.ObtenerPanelDeVentanaActiva()
+            Assert.Equal(Microsoft.Office.Core.MsoCTPDockPosition.msoCTPDockPositionFloating, flotante.DockPosition)
+            Assert.Equal(New Point(120, 80), VentanaActiva(excel).Marcos(flotante).Flotante.Location)
+            Assert.Equal(120, excel.Aplicacion.CommandBars("MT Sheet Manager").Left)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElTemaDeOfficeColoreaElArbol()
+        Aislar()
+        Using clave = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Office\16.0\Common")
+            clave.SetValue("UI Theme", 4, RegistryValueKind.DWord)
+        End Using
+        Try
+            Using excel = IniciarExcel()
+                Dim panel = PanelActivo()
+                panel.SplitContainer1.Panel1.Refresh()
+                Assert.Equal(Color.FromArgb(41, 41, 41), panel.TreeView1.BackColor)
+                Assert.Equal(Color.White, panel.TreeView1.ForeColor)
+            End Using
+        Finally
+            Registry.CurrentUser.DeleteSubKeyTree("Software\Microsoft\Office")
+        End Try
+    End Sub
+End Class
