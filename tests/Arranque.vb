@@ -25,9 +25,9 @@ Friend Module Arranque
     Friend Function IniciarExcel(ParamArray archivos As String()) As ExcelSustituto
         Aislar()
         Global.ExcelAddIn1.My.MySettings.Default.Reset()
-        Dim excel = ExcelSustituto.Iniciar(GetType(ThisAddIn).Assembly.Location, archivos)
+        Dim anfitrion = ExcelSustituto.Iniciar(GetType(ThisAddIn).Assembly.Location, archivos)
         Procesar()
-        Return excel
+        Return anfitrion
     End Function
 
     ''' <summary>Deja correr los mensajes pendientes, también las continuaciones de 50 y 150 ms.</summary>
@@ -39,8 +39,8 @@ Friend Module Arranque
         Loop While DateTime.Now < fin
     End Sub
 
-    Friend Function VentanaActiva(excel As ExcelSustituto) As VentanaExcel
-        Return excel.Ventanas(excel.Aplicacion.ActiveWindow)
+    Friend Function VentanaActiva(anfitrion As ExcelSustituto) As VentanaExcel
+        Return anfitrion.Ventanas(anfitrion.Aplicacion.ActiveWindow)
     End Function
 
     Friend Function PanelActivo() As MiPanelControl
@@ -54,8 +54,8 @@ Friend Module Arranque
     End Function
 
     ''' <summary>
-    ''' Responde, como el usuario, cada cuadro de diálogo que se abra mientras dure: el formulario se
-    ''' anota y se pasa a responder, que lo cierra (p. ej. con su DialogResult).
+    ''' Responde, como el usuario, los cuadros de diálogo que se abran mientras dure, uno tras otro con las
+    ''' respuestas dadas; uno más se cancela. Anota cada uno y el texto de los cuadros de mensaje.
     ''' </summary>
     Friend Class Respondedor
         Implements IDisposable
@@ -64,28 +64,41 @@ Friend Module Arranque
         Public ReadOnly Property Mensajes As New List(Of String)
         Private ReadOnly reloj As New Timer() With {.Interval = 50}
 
-        Public Sub New(responder As Action(Of Form))
+        Public Sub New(ParamArray respuestas As Action(Of Form)())
+            Dim pendientes As New Queue(Of Action(Of Form))(respuestas)
             AddHandler reloj.Tick, Sub()
                                        For Each formulario In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
                                            If formulario.Modal AndAlso formulario.Visible AndAlso Not Dialogos.Contains(formulario) Then
                                                Dialogos.Add(formulario)
                                                Mensajes.Add(TextoDeMensaje(formulario))
-                                               responder(formulario)
+                                               If pendientes.Count > 0 Then
+                                                   pendientes.Dequeue()(formulario)
+                                               Else
+                                                   formulario.DialogResult = DialogResult.Cancel
+                                               End If
                                            End If
                                        Next
                                    End Sub
             reloj.Start()
         End Sub
 
-        ''' <summary>Responde con el botón dado a todo cuadro de mensaje.</summary>
-        Public Sub New(respuesta As DialogResult)
-            Me.New(Sub(f) f.DialogResult = respuesta)
-        End Sub
-
         Public Sub Dispose() Implements IDisposable.Dispose
             reloj.Dispose()
         End Sub
     End Class
+
+    ''' <summary>Pulsa el botón que da ese resultado (Sí, No, Aceptar...).</summary>
+    Friend Function Pulsar(resultado As DialogResult) As Action(Of Form)
+        Return Sub(f) f.DialogResult = resultado
+    End Function
+
+    ''' <summary>Escribe en el cuadro de texto del InputBox y pulsa Aceptar.</summary>
+    Friend Function Escribir(texto As String) As Action(Of Form)
+        Return Sub(f)
+                   f.Controls.OfType(Of TextBox)().First().Text = texto
+                   f.AcceptButton.PerformClick()
+               End Sub
+    End Function
 End Module
 
 Friend Module Raton
@@ -99,5 +112,39 @@ Friend Module Raton
     Friend Sub ClicEnNodo(nodo As TreeNode, boton As MouseButtons)
         Dim metodo = GetType(TreeView).GetMethod("OnNodeMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance)
         metodo.Invoke(nodo.TreeView, {New TreeNodeMouseClickEventArgs(nodo, boton, 1, nodo.Bounds.X + 2, nodo.Bounds.Y + 2)})
+    End Sub
+End Module
+
+Friend Module Arbol
+    ''' <summary>El primer nodo del árbol con ese texto.</summary>
+    Friend Function Nodo(panel As MiPanelControl, texto As String) As TreeNode
+        Dim pendientes As New Stack(Of TreeNode)(panel.TreeView1.Nodes.Cast(Of TreeNode)())
+        While pendientes.Count > 0
+            Dim actual = pendientes.Pop()
+            If actual.Text = texto Then Return actual
+            For Each hijo As TreeNode In actual.Nodes
+                pendientes.Push(hijo)
+            Next
+        End While
+        Return Nothing
+    End Function
+
+    ''' <summary>Clic derecho en el nodo (lo selecciona y abre su menú) y clic en el elemento.</summary>
+    Friend Sub ElegirEnMenu(nodo As TreeNode, elemento As ToolStripMenuItem)
+        ClicEnNodo(nodo, MouseButtons.Right)
+        elemento.PerformClick()
+        elemento.Owner?.Hide()
+    End Sub
+
+    ''' <summary>Suelta el nodo arrastrado sobre otro, o sobre el espacio vacío debajo del último.</summary>
+    Friend Sub Soltar(arrastrado As TreeNode, destino As TreeNode)
+        Dim arbol = arrastrado.TreeView
+        If Not arbol.AllowDrop Then Return
+        arbol.ExpandAll()
+        Dim punto = If(destino Is Nothing, New Point(5, arbol.ClientSize.Height - 5), New Point(destino.Bounds.X + 2, destino.Bounds.Y + 2))
+        Dim enPantalla = arbol.PointToScreen(punto)
+        Dim datos As New DragEventArgs(New DataObject(arrastrado), 0, enPantalla.X, enPantalla.Y, DragDropEffects.Move, DragDropEffects.Move)
+        GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(arbol, {datos})
+        Procesar()
     End Sub
 End Module

@@ -21,7 +21,7 @@ Public Class ExcelConElComplementoTests
 
     <Fact>
     Public Sub AlArrancarHayUnPanelParaLaVentanaActivaYLaCintaEstaMarcada()
-        Using excel = IniciarExcel()
+        Using anfitrion = IniciarExcel()
             Assert.True(Globals.ThisAddIn.ObtenerPanelDeVentanaActiva().Visible)
             Assert.Equal({"Hoja1", "Hoja2", "Hoja3"}, Textos(PanelActivo().TreeView1.Nodes(0).Nodes))
             Assert.True(Cinta.Checked)
@@ -30,20 +30,20 @@ Public Class ExcelConElComplementoTests
 
     <Fact>
     Public Sub LaCintaOcultaYMuestraElPanelDeLaVentanaActivaOAvisaQueNoHayPanel()
-        Using excel = IniciarExcel()
-            Dim boton = VentanaActiva(excel).BotonCinta("PRIRONOR Sheet Manager")
+        Using anfitrion = IniciarExcel()
+            Dim boton = VentanaActiva(anfitrion).BotonCinta("PRIRONOR Sheet Manager")
             boton.PerformClick()
             Assert.False(Globals.ThisAddIn.ObtenerPanelDeVentanaActiva().Visible)
             boton.PerformClick()
             Assert.True(Globals.ThisAddIn.ObtenerPanelDeVentanaActiva().Visible)
 
             ' Un libro abierto con los eventos desactivados no recibe panel.
-            excel.Aplicacion.EnableEvents = False
-            VentanaActiva(excel).ItemNuevoLibro.PerformClick()
-            excel.Aplicacion.EnableEvents = True
-            Dim respuestas As New Respondedor(DialogResult.OK)
+            anfitrion.Aplicacion.EnableEvents = False
+            VentanaActiva(anfitrion).ItemNuevoLibro.PerformClick()
+            anfitrion.Aplicacion.EnableEvents = True
+            Dim respuestas As New Respondedor(Pulsar(DialogResult.OK))
             Using respuestas
-                VentanaActiva(excel).BotonCinta("PRIRONOR Sheet Manager").PerformClick()
+                VentanaActiva(anfitrion).BotonCinta("PRIRONOR Sheet Manager").PerformClick()
             End Using
             Assert.Equal({"No se encontró un panel para esta ventana."}, respuestas.Mensajes)
         End Using
@@ -51,11 +51,11 @@ Public Class ExcelConElComplementoTests
 
     <Fact>
     Public Sub CadaVentanaTieneSuPanelYLaCintaSigueAlPanelDeLaVentanaActiva()
-        Using excel = IniciarExcel()
-            Dim primera = VentanaActiva(excel)
+        Using anfitrion = IniciarExcel()
+            Dim primera = VentanaActiva(anfitrion)
             primera.ItemNuevoLibro.PerformClick()
             Procesar()
-            Dim segunda = VentanaActiva(excel)
+            Dim segunda = VentanaActiva(anfitrion)
             Dim panelSegunda = Globals.ThisAddIn.ObtenerPanelDeVentanaActiva()
             Assert.NotSame(primera, segunda)
             Assert.Equal(2, Globals.ThisAddIn.CustomTaskPanes.Count)
@@ -70,28 +70,28 @@ Public Class ExcelConElComplementoTests
             segunda.ItemCerrarLibro.PerformClick()
             Procesar()
             Assert.Equal(1, Globals.ThisAddIn.CustomTaskPanes.Count)
-            Assert.False(excel.Ventanas.ContainsKey(segunda.Ventana))
+            Assert.False(anfitrion.Ventanas.ContainsKey(segunda.Ventana))
         End Using
     End Sub
 
     <Fact>
     Public Sub UnClicEnUnaHojaDelArbolLaActivaEnExcel()
-        Using excel = IniciarExcel()
+        Using anfitrion = IniciarExcel()
             ClicEnNodo(PanelActivo().TreeView1.Nodes(0).Nodes(2), MouseButtons.Left)
-            Assert.Equal("Hoja3", CType(excel.Aplicacion.ActiveWorkbook.ActiveSheet, Excel.Worksheet).Name)
+            Assert.Equal("Hoja3", CType(anfitrion.Aplicacion.ActiveWorkbook.ActiveSheet, Excel.Worksheet).Name)
         End Using
     End Sub
 
     <Fact>
     Public Sub LaGeometriaDelPanelSeGuardaYElPanelSiguienteLaRecupera()
-        Using excel = IniciarExcel()
-            Dim marco = VentanaActiva(excel).Marcos(Globals.ThisAddIn.ObtenerPanelDeVentanaActiva())
+        Using anfitrion = IniciarExcel()
+            Dim marco = VentanaActiva(anfitrion).Marcos(Globals.ThisAddIn.ObtenerPanelDeVentanaActiva())
             marco.ArrastrarSeparador(-50, 0)
             Assert.Equal(440, Ajustes.TaskPaneWidth)
             marco.ItemsPosicion(Microsoft.Office.Core.MsoCTPDockPosition.msoCTPDockPositionLeft).PerformClick()
             Assert.Equal(0, Ajustes.TaskPaneDockPosition)
 
-            VentanaActiva(excel).ItemNuevoLibro.PerformClick()
+            VentanaActiva(anfitrion).ItemNuevoLibro.PerformClick()
             Procesar()
             Dim nuevo = Globals.ThisAddIn.ObtenerPanelDeVentanaActiva()
             Assert.Equal(Microsoft.Office.Core.MsoCTPDockPosition.msoCTPDockPositionLeft, nuevo.DockPosition)
@@ -100,12 +100,12 @@ Public Class ExcelConElComplementoTests
             Ajustes.TaskPaneDockPosition = Microsoft.Office.Core.MsoCTPDockPosition.msoCTPDockPositionFloating
             Ajustes.TaskPaneFloatingLeft = 120
             Ajustes.TaskPaneFloatingTop = 80
-            VentanaActiva(excel).ItemNuevoLibro.PerformClick()
+            VentanaActiva(anfitrion).ItemNuevoLibro.PerformClick()
             Procesar()
             Dim flotante = Globals.ThisAddIn.ObtenerPanelDeVentanaActiva()
             Assert.Equal(Microsoft.Office.Core.MsoCTPDockPosition.msoCTPDockPositionFloating, flotante.DockPosition)
-            Assert.Equal(New Point(120, 80), VentanaActiva(excel).Marcos(flotante).Flotante.Location)
-            Assert.Equal(120, excel.Aplicacion.CommandBars("MT Sheet Manager").Left)
+            Assert.Equal(New Point(120, 80), VentanaActiva(anfitrion).Marcos(flotante).Flotante.Location)
+            Assert.Equal(120, anfitrion.Aplicacion.CommandBars("MT Sheet Manager").Left)
         End Using
     End Sub
 
@@ -116,7 +116,7 @@ Public Class ExcelConElComplementoTests
             clave.SetValue("UI Theme", 4, RegistryValueKind.DWord)
         End Using
         Try
-            Using excel = IniciarExcel()
+            Using anfitrion = IniciarExcel()
                 Dim panel = PanelActivo()
                 panel.SplitContainer1.Panel1.Refresh()
                 Assert.Equal(Color.FromArgb(41, 41, 41), panel.TreeView1.BackColor)
