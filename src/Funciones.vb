@@ -6,7 +6,7 @@ Module Funciones
     Public ConexionInternet As Boolean
     Public DiasREstantes As Double
     Public CtrlActivados As Boolean
-    Public RutaCoreData As String = "https://apps.example/apps/mtsm/core/v1.0/"
+    Public RutaCoreData As String = My.Settings.RutaCoreData
     Public CodMaqStr As String = ""
     Public ArgumentoAyuda As String = ""
     Public RequerirActivacion As String = ""

@@ -16,9 +16,46 @@ Partial Public NotInheritable Class ThisAddIn
     Private ReadOnly formActivacion As New ExcelAddIn1.FrmActivacion
 
     Private Sub ThisAddIn_Startup() Handles Me.Startup
+        ConexionInternet = TieneInternet()
+        CodMaqStr = GetNSDrSys()
+        If ConexionInternet Then LeerEstadoDeLicencia("")
+
+        ' Sin activar: el usuario elige probar, ingresar un código o comprar una licencia.
+        If VersionEntregaAPP = "-1" AndAlso frmLicenciaUso.ShowDialog() = DialogResult.OK Then
+            Select Case LeerRegistroData("MTSheetManager", "Opciones", "LoadOpc", "")
+                Case "1"
+                    If ConexionInternet Then LeerEstadoDeLicencia("&prueba=1")
+                Case "2"
+                    formActivacion.ShowDialog()
+                Case "3"
+                    Process.Start(New ProcessStartInfo("explorer.exe", UrlCompra))
+            End Select
+        End If
+        CtrlActivados = VersionEntregaAPP = "0" OrElse VersionEntregaAPP = "1" OrElse VersionEntregaAPP = "3" OrElse (VersionEntregaAPP = "2" AndAlso DiasREstantes > 0)
+
         ExcelCommandBars = Application.CommandBars
         CrearPanelParaVentana(Application.ActiveWindow)
     End Sub
+
+    ''' <summary>
+    ''' Lee del servidor el estado de la licencia de esta PC. Una etiqueta que no viene en la respuesta
+    ''' deja su valor como estaba.
+    ''' </summary>
+    Private Sub LeerEstadoDeLicencia(ByVal prueba As String)
+        Dim Respuesta As String = WRequest(RutaCoreData & "sm_ver_x.php" & "?idpcx=" & CodMaqStr & "&CP=" & UCase(Environ("COMPUTERNAME")) & prueba)
+        VersionEntregaAPP = ValorRecibido(Respuesta, "E", VersionEntregaAPP)
+        DiasREstantes = Val(ValorRecibido(Respuesta, "R", Str(DiasREstantes)))
+        Str_id_producto = ValorRecibido(Respuesta, "D", Str_id_producto)
+        VersionAppServidor = ValorRecibido(Respuesta, "V", VersionAppServidor)
+        UrlCompra = ValorRecibido(Respuesta, "C", UrlCompra)
+        UrlHome = ValorRecibido(Respuesta, "H", UrlHome)
+        ExisteActualizacion = Val(VersionAppServidor) > VersionAPP
+    End Sub
+
+    Private Function ValorRecibido(ByVal Respuesta As String, ByVal Etiqueta As String, ByVal ValorActual As String) As String
+        Dim Valor As String = Valfdb(Respuesta, Etiqueta)
+        Return If(Valor = "", ValorActual, Valor)
+    End Function
 
     ''' <summary>
     ''' This can fire very often, and each time it refreshes the active workbook's pane. Errors are

@@ -19,13 +19,46 @@ Friend Module Arranque
         End If
         If IO.Directory.Exists(carpeta) Then IO.Directory.Delete(carpeta, True)
         IO.Directory.CreateDirectory(carpeta)
+        ' explorer.exe sustituto en el PATH; anota cada dirección que recibe.
+        Environment.SetEnvironmentVariable("PATH", AppDomain.CurrentDomain.BaseDirectory & IO.Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
+        Environment.SetEnvironmentVariable("EXPLORER_REGISTRO", RegistroDeExplorer)
     End Sub
 
-    ''' <summary>Arranca Excel con el complemento, con My.Settings en sus valores por defecto.</summary>
-    Friend Function IniciarExcel(ParamArray archivos As String()) As ExcelSustituto
+    Friend ReadOnly Property RegistroDeExplorer As String
+        Get
+            Return IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "explorer.txt")
+        End Get
+    End Property
+
+    ''' <summary>Las direcciones que recibió explorer.exe desde la última llamada, que las olvida.</summary>
+    Friend Function DireccionesAbiertas() As String()
+        If Not IO.File.Exists(RegistroDeExplorer) Then Return {}
+        Dim lineas = IO.File.ReadAllLines(RegistroDeExplorer)
+        IO.File.Delete(RegistroDeExplorer)
+        Return lineas
+    End Function
+
+    ''' <summary>
+    ''' Arranca Excel con el complemento, con My.Settings en sus valores por defecto y el estado de la licencia
+    ''' de un proceso nuevo. El diálogo de licencia de uso, que sale en cada arranque sin activar, se cancela,
+    ''' salvo que se den otras respuestas.
+    ''' </summary>
+    Friend Function IniciarExcel(Optional respuestas As Respondedor = Nothing) As ExcelSustituto
         Aislar()
         Global.ExcelAddIn1.My.MySettings.Default.Reset()
-        Dim anfitrion = ExcelSustituto.Iniciar(GetType(ThisAddIn).Assembly.Location, archivos)
+        Funciones.VersionEntregaAPP = "-1"
+        Funciones.DiasREstantes = 0
+        Funciones.VersionAppServidor = ""
+        Funciones.ExisteActualizacion = False
+        Funciones.UrlCompra = ""
+        Funciones.UrlHome = ""
+        ' My.Settings de Mono lee applicationSettings de la configuración del ejecutable (en las pruebas,
+        ' testhost): las llamadas de licencia van al servidor sustituto de la configuración de las pruebas.
+        Funciones.RutaCoreData = Configuration.ConfigurationManager.AppSettings("ServidorDeLicencias")
+        Dim anfitrion As ExcelSustituto
+        Using If(respuestas, New Respondedor(Pulsar(DialogResult.Cancel)))
+            anfitrion = ExcelSustituto.Iniciar(GetType(ThisAddIn).Assembly.Location, {})
+        End Using
         Procesar()
         Return anfitrion
     End Function
@@ -63,6 +96,7 @@ Friend Module Arranque
         Public ReadOnly Property Dialogos As New List(Of Form)
         Public ReadOnly Property Mensajes As New List(Of String)
         Private ReadOnly reloj As New Timer() With {.Interval = 50}
+        Private ReadOnly respondidos As New Dictionary(Of Form, DateTime)
 
         Public Sub New(ParamArray respuestas As Action(Of Form)())
             Dim pendientes As New Queue(Of Action(Of Form))(respuestas)
@@ -71,12 +105,17 @@ Friend Module Arranque
                                            If formulario.Modal AndAlso formulario.Visible AndAlso Not Dialogos.Contains(formulario) Then
                                                Dialogos.Add(formulario)
                                                Mensajes.Add(TextoDeMensaje(formulario))
-                                               If pendientes.Count > 0 Then
-                                                   pendientes.Dequeue()(formulario)
-                                               Else
-                                                   formulario.DialogResult = DialogResult.Cancel
-                                               End If
+                                               respondidos(formulario) = DateTime.Now
+                                               Dim respuesta = If(pendientes.Count > 0, pendientes.Dequeue(), Pulsar(DialogResult.Cancel))
+                                               ' Fuera de este Tick, para que un diálogo que abra la respuesta también se responda.
+                                               formulario.BeginInvoke(Sub() respuesta(formulario))
                                            End If
+                                       Next
+                                       ' Un diálogo que sigue abierto mucho después de responderlo se cancela: la prueba
+                                       ' falla en sus comprobaciones en vez de quedarse esperando.
+                                       For Each par In respondidos.Where(Function(r) r.Key.Visible AndAlso DateTime.Now - r.Value > TimeSpan.FromSeconds(15)).ToList()
+                                           respondidos(par.Key) = DateTime.MaxValue
+                                           par.Key.DialogResult = DialogResult.Cancel
                                        Next
                                    End Sub
             reloj.Start()

@@ -106,6 +106,15 @@ Namespace My
                 Me("FrmAyudaHeigth") = value
             End Set
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("https://apps.example/apps/mtsm/core/v1.0/")>
+        Public ReadOnly Property RutaCoreData() As String
+            Get
+                Return CType(Me("RutaCoreData"), String)
+            End Get
+        End Property
     End Class
 End Namespace
 

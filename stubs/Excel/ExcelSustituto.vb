@@ -9,6 +9,7 @@
 '   A1=valor            una celda de la hoja anterior, con su texto
 '   Las líneas vacías y las que empiezan con # no cuentan. Ejemplo: una hoja ___ConfigTree muyoculta con
 '   A1=Ventas, B1=Descripción, C1=Hoja1 es un libro con el grupo Ventas que contiene Hoja1.
+Imports System.Configuration
 Imports System.Reflection
 Imports System.Text.RegularExpressions
 Imports Microsoft.VisualStudio.Tools.Applications.Runtime
@@ -32,12 +33,16 @@ Public Class ExcelSustituto
     ''' <summary>Termina el bucle de mensajes cuando se cierra la última ventana.</summary>
     Public ReadOnly Property Contexto As New ApplicationContext()
     Private complemento As IEntryPoint
+    Private licencias As ServidorLocal
 
     Private Sub New()
         AddHandler Aplicacion.VentanaAbierta, AddressOf AbrirVentana
     End Sub
 
-    ''' <summary>Excel arranca con un libro nuevo, o con los archivos dados, y luego carga el complemento.</summary>
+    ''' <summary>
+    ''' Excel arranca con un libro nuevo, o con los archivos dados; el servidor de licencias sustituto de su
+    ''' configuración empieza a atender y luego se carga el complemento.
+    ''' </summary>
     Public Shared Function Iniciar(rutaComplemento As String, archivos As IEnumerable(Of String)) As ExcelSustituto
         Dim anfitrion As New ExcelSustituto()
         If archivos.Any() Then
@@ -47,6 +52,8 @@ Public Class ExcelSustituto
         Else
             anfitrion.Aplicacion.Workbooks.Add()
         End If
+        Dim prefijo = ConfigurationManager.AppSettings("ServidorDeLicencias")
+        If prefijo IsNot Nothing Then anfitrion.licencias = ServidorDeLicencias.Iniciar(prefijo)
         anfitrion.CargarComplemento(Assembly.LoadFrom(rutaComplemento))
         Return anfitrion
     End Function
@@ -127,6 +134,7 @@ Public Class ExcelSustituto
         For Each ventana In Ventanas.Values.ToList()
             ventana.Dispose()
         Next
+        licencias?.Dispose()
         Contexto.ExitThread()
     End Sub
 End Class
