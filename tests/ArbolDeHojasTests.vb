@@ -28,10 +28,6 @@ Public Class ArbolDeHojasTests
         Return libro
     End Function
 
-    Private Shared Function Textos(nodos As TreeNodeCollection) As String()
-        Return nodos.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
-    End Function
-
     <Fact>
     Public Sub ElArbolMuestraGruposYHojasSueltasConColorYSeleccion()
         Dim panel As New MiPanelControl()

@@ -155,6 +155,11 @@ Friend Module Raton
 End Module
 
 Friend Module Arbol
+    ''' <summary>Los textos de los nodos, en orden.</summary>
+    Friend Function Textos(nodos As TreeNodeCollection) As String()
+        Return nodos.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
+    End Function
+
     ''' <summary>El primer nodo del árbol con ese texto.</summary>
     Friend Function Nodo(panel As MiPanelControl, texto As String) As TreeNode
         Dim pendientes As New Stack(Of TreeNode)(panel.TreeView1.Nodes.Cast(Of TreeNode)())

@@ -53,10 +53,6 @@ Public Class EdicionTests
         Return Libro.Sheets.Cast(Of Excel.Worksheet)().Select(Function(h) h.Name).ToArray()
     End Function
 
-    Private Shared Function Textos(nodo As TreeNode) As String()
-        Return nodo.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
-    End Function
-
     <Fact>
     Public Sub CrearGrupoDesdeElBotonYElMenuRaizCreaLaHojaDeConfiguracion()
         Dim panel = PanelHabilitado()
@@ -68,7 +64,7 @@ Public Class EdicionTests
             ElegirEnMenu(panel.TreeView1.Nodes(0), panel.ItemCrearGrupoRaiz)
         End Using
 
-        Assert.Equal({"Ventas", "Compras", "Hoja1", "Hoja2", "Hoja3"}, Textos(panel.TreeView1.Nodes(0)))
+        Assert.Equal({"Ventas", "Compras", "Hoja1", "Hoja2", "Hoja3"}, Textos(panel.TreeView1.Nodes(0).Nodes))
         Assert.Equal({"Ventas"}, Fila(1))
         Assert.Equal({"Compras"}, Fila(2))
         Assert.Empty(Fila(3))
@@ -83,7 +79,7 @@ Public Class EdicionTests
             ElegirEnMenu(Nodo(panel, "Ventas"), panel.ItemRenombrar)
         End Using
         Assert.Equal({"Ventas 2026", Nothing, "Hoja1", "Hoja2"}, Fila(1))
-        Assert.Equal({"Hoja1", "Hoja2"}, Textos(Nodo(panel, "Ventas 2026")))
+        Assert.Equal({"Hoja1", "Hoja2"}, Textos(Nodo(panel, "Ventas 2026").Nodes))
     End Sub
 
     <Fact>
@@ -127,7 +123,7 @@ Public Class EdicionTests
             ElegirEnMenu(Nodo(panel, "Ventas"), panel.ItemEliminar)
         End Using
         Assert.Equal({"Compras", "De proveedores", "Hoja3"}, Fila(1))
-        Assert.Equal({"Compras", "Hoja1", "Hoja2", "Hoja4", "Hoja5"}, Textos(panel.TreeView1.Nodes(0)))
+        Assert.Equal({"Compras", "Hoja1", "Hoja2", "Hoja4", "Hoja5"}, Textos(panel.TreeView1.Nodes(0).Nodes))
 
         ClicEnNodo(panel.TreeView1.Nodes(0), MouseButtons.Right)
         Assert.True(panel.ItemEliminarTodasLasCarpetas.Available)
@@ -136,7 +132,7 @@ Public Class EdicionTests
         End Using
         panel.MenuRaiz.Hide()
         Assert.Empty(Fila(1))
-        Assert.Equal({"Hoja1", "Hoja2", "Hoja3", "Hoja4", "Hoja5"}, Textos(panel.TreeView1.Nodes(0)))
+        Assert.Equal({"Hoja1", "Hoja2", "Hoja3", "Hoja4", "Hoja5"}, Textos(panel.TreeView1.Nodes(0).Nodes))
         ClicEnNodo(panel.TreeView1.Nodes(0), MouseButtons.Right)
         Assert.False(panel.ItemEliminarTodasLasCarpetas.Available)
         panel.MenuRaiz.Hide()
@@ -152,11 +148,11 @@ Public Class EdicionTests
         End Using
         Assert.Equal("El grupo ingresado no existe.", respuestas.Mensajes(2))
         Assert.Equal({"Compras", "De proveedores", "Hoja3", "Hoja4"}, Fila(2))
-        Assert.Equal({"Hoja3", "Hoja4"}, Textos(Nodo(panel, "Compras")))
+        Assert.Equal({"Hoja3", "Hoja4"}, Textos(Nodo(panel, "Compras").Nodes))
 
         ElegirEnMenu(Nodo(panel, "Hoja1"), panel.ItemSacarDeCarpeta)
         Assert.Equal({"Ventas", Nothing, "Hoja2"}, Fila(1))
-        Assert.Equal({"Ventas", "Compras", "Hoja1", "Hoja5"}, Textos(panel.TreeView1.Nodes(0)))
+        Assert.Equal({"Ventas", "Compras", "Hoja1", "Hoja5"}, Textos(panel.TreeView1.Nodes(0).Nodes))
     End Sub
 
     <Fact>
@@ -176,7 +172,7 @@ Public Class EdicionTests
         Assert.Equal({"Ventas", Nothing, "Hoja4"}, Fila(1))
         Assert.Equal({"Compras", "De proveedores"}, Fila(2))
         Assert.Equal({"___ConfigTree", "Hoja4", "Hoja3", "Hoja1", "Hoja2", "Hoja5"}, Pestañas())
-        Assert.Equal({"Ventas", "Compras", "Hoja3", "Hoja1", "Hoja2", "Hoja5"}, Textos(panel.TreeView1.Nodes(0)))
+        Assert.Equal({"Ventas", "Compras", "Hoja3", "Hoja1", "Hoja2", "Hoja5"}, Textos(panel.TreeView1.Nodes(0).Nodes))
     End Sub
 
     <Fact>
@@ -194,7 +190,7 @@ Public Class EdicionTests
         Assert.Equal({"Enero", "Hoja2", "Hoja3", "Notas", "Hoja5", "___ConfigTree"}, Pestañas())
         Assert.Equal("El nombre de la hoja no puede superar los 31 caracteres.", respuestas.Mensajes(3))
         Assert.StartsWith("No se pudo renombrar la hoja.", respuestas.Mensajes(5))
-        Assert.Equal({"Enero", "Hoja2"}, Textos(Nodo(panel, "Ventas")))
+        Assert.Equal({"Enero", "Hoja2"}, Textos(Nodo(panel, "Ventas").Nodes))
     End Sub
 
     <Fact>
@@ -203,7 +199,7 @@ Public Class EdicionTests
         ElegirEnMenu(Nodo(panel, "Hoja1"), panel.ItemDuplicarHoja)
         Procesar()
         Assert.Equal({"Ventas", Nothing, "Hoja1", "Hoja1 (2)", "Hoja2"}, Fila(1))
-        Assert.Equal({"Hoja1", "Hoja1 (2)", "Hoja2"}, Textos(Nodo(panel, "Ventas")))
+        Assert.Equal({"Hoja1", "Hoja1 (2)", "Hoja2"}, Textos(Nodo(panel, "Ventas").Nodes))
 
         ElegirEnMenu(Nodo(panel, "Hoja4"), panel.ItemDuplicarHojaSuelta)
         Procesar()
@@ -226,7 +222,7 @@ Public Class EdicionTests
         VentanaActiva(anfitrion).ItemEliminarHoja.PerformClick()
         Procesar()
         Assert.Equal({"Compras", "De proveedores"}, Fila(2))
-        Assert.Equal({"Ventas", "Compras", "Hoja4", "Hoja5"}, Textos(panel.TreeView1.Nodes(0)))
+        Assert.Equal({"Ventas", "Compras", "Hoja4", "Hoja5"}, Textos(panel.TreeView1.Nodes(0).Nodes))
 
         Dim ultima = PanelHabilitado("[Sola]" & vbLf & "[Oculta] oculta" & vbLf)
         Dim respuestas As New Respondedor()

@@ -15,10 +15,6 @@ Public Class ExcelConElComplementoTests
         End Get
     End Property
 
-    Private Shared Function Textos(nodos As TreeNodeCollection) As String()
-        Return nodos.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
-    End Function
-
     <Fact>
     Public Sub AlArrancarHayUnPanelParaLaVentanaActivaYLaCintaEstaMarcada()
         Using anfitrion = IniciarExcel()

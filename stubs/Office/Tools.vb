@@ -159,12 +159,22 @@ Namespace Microsoft.Office.Tools
             Set(value As MsoCTPDockPosition)
                 If value = posicion Then Return
                 posicion = value
-                Dim barras As CommandBars = CType(Window, Microsoft.Office.Interop.Excel.Window).Parent.Application.CommandBars
-                If barraFlotante IsNot Nothing Then barras.Quitar(barraFlotante)
-                barraFlotante = If(value = MsoCTPDockPosition.msoCTPDockPositionFloating, barras.Agregar(Title), Nothing)
+                QuitarBarraFlotante()
+                If value = MsoCTPDockPosition.msoCTPDockPositionFloating Then barraFlotante = Barras.Agregar(Title)
                 RaiseEvent DockPositionChanged(Me, EventArgs.Empty)
             End Set
         End Property
+
+        Private ReadOnly Property Barras As CommandBars
+            Get
+                Return CType(Window, Microsoft.Office.Interop.Excel.Window).Parent.Application.CommandBars
+            End Get
+        End Property
+
+        Friend Sub QuitarBarraFlotante()
+            If barraFlotante IsNot Nothing Then Barras.Quitar(barraFlotante)
+            barraFlotante = Nothing
+        End Sub
 
         ''' <summary>La barra de comandos del panel flotante, o Nothing si está acoplado.</summary>
         Public ReadOnly Property BarraFlotanteDelPanel As CommandBar
@@ -190,7 +200,7 @@ Namespace Microsoft.Office.Tools
         End Function
 
         Public Sub Remove(customTaskPane As CustomTaskPane)
-            customTaskPane.DockPosition = MsoCTPDockPosition.msoCTPDockPositionRight
+            customTaskPane.QuitarBarraFlotante()
             paneles.Remove(customTaskPane)
             RaiseEvent PanelesCambiados(Me, EventArgs.Empty)
             customTaskPane.Control.Dispose()
