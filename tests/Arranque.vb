@@ -30,10 +30,18 @@ Friend Module Arranque
         End Get
     End Property
 
-    ''' <summary>Las direcciones que recibió explorer.exe desde la última llamada, que las olvida.</summary>
-    Friend Function DireccionesAbiertas() As String()
-        If Not IO.File.Exists(RegistroDeExplorer) Then Return {}
-        Dim lineas = IO.File.ReadAllLines(RegistroDeExplorer)
+    ''' <summary>
+    ''' Las direcciones que recibió explorer.exe desde la última llamada, que las olvida; espera (hasta 5 s)
+    ''' a que lleguen las esperadas, pues cada explorer.exe corre en su propio proceso.
+    ''' </summary>
+    Friend Function DireccionesAbiertas(Optional esperadas As Integer = 0) As String()
+        Dim limite = DateTime.Now.AddSeconds(5)
+        Dim lineas As String() = {}
+        Do
+            If IO.File.Exists(RegistroDeExplorer) Then lineas = IO.File.ReadAllLines(RegistroDeExplorer)
+            If lineas.Length >= esperadas OrElse DateTime.Now > limite Then Exit Do
+            Procesar(50)
+        Loop
         IO.File.Delete(RegistroDeExplorer)
         Return lineas
     End Function
@@ -64,7 +72,7 @@ Friend Module Arranque
     End Function
 
     ''' <summary>Deja correr los mensajes pendientes, también las continuaciones de 50 y 150 ms.</summary>
-    Friend Sub Procesar(Optional milisegundos As Integer = 400)
+    Friend Sub Procesar(Optional milisegundos As Integer = 600)
         Dim fin = DateTime.Now.AddMilliseconds(milisegundos)
         Do
             System.Windows.Forms.Application.DoEvents()

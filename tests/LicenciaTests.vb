@@ -89,7 +89,7 @@ Public Class LicenciaTests
         DireccionesAbiertas()
         Using IniciarExcel(New Respondedor(Elegir(Function(f) f.RbIrAComprarLic)))
             Assert.Equal("3", OpcionGuardada())
-            Assert.Single(DireccionesAbiertas())
+            Assert.Single(DireccionesAbiertas(1))
         End Using
     End Sub
 
@@ -231,8 +231,7 @@ Public Class LicenciaTests
                 ClicEnEnlace(acerca.LinkLabelUrl)
                 ClicEnEnlace(acerca.LblActualizar4)
             End Using
-            Procesar(300)
-            Assert.Equal({"http://127.0.0.1:8932/", "http://127.0.0.1:8932/comprar"}, DireccionesAbiertas())
+            Assert.Equal({"http://127.0.0.1:8932/", "http://127.0.0.1:8932/comprar"}, DireccionesAbiertas(2).OrderBy(Function(d) d))
         End Using
     End Sub
 
