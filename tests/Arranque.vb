@@ -149,16 +149,19 @@ Friend Module Arranque
 End Module
 
 Friend Module Raton
+    ''' <summary>Lo que hace el sistema ante un gesto del usuario: el método protegido On... del control.</summary>
+    Friend Sub Lanzar(control As Control, metodo As String, argumentos As EventArgs)
+        control.GetType().GetMethod(metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {argumentos})
+    End Sub
+
     ''' <summary>El usuario pasa a esa ventana (sin gestor de ventanas, Mono no la activa por sí solo).</summary>
     Friend Sub ActivarVentana(ventana As Form)
-        Dim metodo = GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance)
-        metodo.Invoke(ventana, {EventArgs.Empty})
+        Lanzar(ventana, "OnActivated", EventArgs.Empty)
     End Sub
 
     ''' <summary>Un clic del usuario sobre un nodo: el TreeView lanza NodeMouseClick.</summary>
     Friend Sub ClicEnNodo(nodo As TreeNode, boton As MouseButtons)
-        Dim metodo = GetType(TreeView).GetMethod("OnNodeMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance)
-        metodo.Invoke(nodo.TreeView, {New TreeNodeMouseClickEventArgs(nodo, boton, 1, nodo.Bounds.X + 2, nodo.Bounds.Y + 2)})
+        Lanzar(nodo.TreeView, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(nodo, boton, 1, nodo.Bounds.X + 2, nodo.Bounds.Y + 2))
     End Sub
 End Module
 
@@ -196,7 +199,7 @@ Friend Module Arbol
         Dim punto = If(destino Is Nothing, New Point(5, arbol.ClientSize.Height - 5), New Point(destino.Bounds.X + 2, destino.Bounds.Y + 2))
         Dim enPantalla = arbol.PointToScreen(punto)
         Dim datos As New DragEventArgs(New DataObject(arrastrado), 0, enPantalla.X, enPantalla.Y, DragDropEffects.Move, DragDropEffects.Move)
-        GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(arbol, {datos})
+        Lanzar(arbol, "OnDragDrop", datos)
         Procesar()
     End Sub
 End Module

@@ -1,6 +1,5 @@
 ' J1 (la parte de la licencia del arranque) y J19 a J24: los diálogos de licencia como los encuentra el
 ' usuario, con el servidor de licencias sustituto o con uno propio de la prueba en esta máquina.
-Imports System.Reflection
 Imports Microsoft.Win32
 
 Public Class LicenciaTests
@@ -39,8 +38,7 @@ Public Class LicenciaTests
     End Function
 
     Private Shared Sub ClicEnEnlace(enlace As LinkLabel)
-        GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).
-            Invoke(enlace, {New LinkLabelLinkClickedEventArgs(enlace.Links(0))})
+        Lanzar(enlace, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(enlace.Links(0)))
     End Sub
 
     <Fact>
@@ -251,7 +249,7 @@ Public Class LicenciaTests
                     Assert.Null(clave.GetValue("ArgumentoAyuda"))
                 End Using
                 ayuda.Size = New Size(720, 530)
-                GetType(Form).GetMethod("OnResizeEnd", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ayuda, {EventArgs.Empty})
+                Lanzar(ayuda, "OnResizeEnd", EventArgs.Empty)
                 Assert.Equal(720, ajustes.FrmAyudaWidth)
                 Assert.Equal(530, ajustes.FrmAyudaHeigth)
             End Using

@@ -8,7 +8,6 @@ Public Class MarcoPanel
 
     Private ReadOnly panel As Microsoft.Office.Tools.CustomTaskPane
     Private ReadOnly ventana As VentanaExcel
-    Private ReadOnly anfitrion As ExcelSustituto
     Private ReadOnly cabecera As New ToolStrip() With {.GripStyle = ToolStripGripStyle.Hidden}
     Private ReadOnly separador As New Panel() With {.BackColor = Color.Silver}
     Friend ReadOnly BotonCerrar As New ToolStripButton("×")
@@ -16,22 +15,21 @@ Public Class MarcoPanel
     Friend Flotante As Form
     Private inicioArrastre As Point
 
-    Friend Sub New(panel As Microsoft.Office.Tools.CustomTaskPane, ventana As VentanaExcel, anfitrion As ExcelSustituto)
+    Friend Sub New(panel As Microsoft.Office.Tools.CustomTaskPane, ventana As VentanaExcel)
         Me.panel = panel
         Me.ventana = ventana
-        Me.anfitrion = anfitrion
         Dim menuPosicion As New ToolStripDropDownButton("Posición")
         For Each par In {(MsoCTPDockPosition.msoCTPDockPositionLeft, "Izquierda"), (MsoCTPDockPosition.msoCTPDockPositionTop, "Arriba"),
                          (MsoCTPDockPosition.msoCTPDockPositionRight, "Derecha"), (MsoCTPDockPosition.msoCTPDockPositionBottom, "Abajo"),
                          (MsoCTPDockPosition.msoCTPDockPositionFloating, "Flotante")}
             Dim posicion = par.Item1
             Dim item As New ToolStripMenuItem(par.Item2)
-            AddHandler item.Click, Sub() Accion(Sub() panel.DockPosition = posicion)
+            AddHandler item.Click, Sub() ventana.Accion(Sub() panel.DockPosition = posicion)
             ItemsPosicion.Add(posicion, item)
             menuPosicion.DropDownItems.Add(item)
         Next
         BotonCerrar.Alignment = ToolStripItemAlignment.Right
-        AddHandler BotonCerrar.Click, Sub() Accion(Sub() panel.Visible = False)
+        AddHandler BotonCerrar.Click, Sub() ventana.Accion(Sub() panel.Visible = False)
         cabecera.Items.Add(New ToolStripLabel(panel.Title))
         cabecera.Items.Add(BotonCerrar)
         cabecera.Items.Add(menuPosicion)
@@ -44,11 +42,6 @@ Public Class MarcoPanel
         AddHandler panel.DockPositionChanged, AddressOf Colocar
         AddHandler panel.Control.SizeChanged, AddressOf Ajustar
         Colocar()
-    End Sub
-
-    Private Sub Accion(hacer As Action)
-        hacer()
-        anfitrion.TrasAccionDelUsuario()
     End Sub
 
     Private ReadOnly Property Lateral As Boolean
@@ -89,7 +82,7 @@ Public Class MarcoPanel
                 AddHandler Flotante.Move, AddressOf Flotante_Move
                 AddHandler Flotante.FormClosing, Sub(s As Object, cierre As FormClosingEventArgs)
                                                      cierre.Cancel = True
-                                                     Accion(Sub() panel.Visible = False)
+                                                     ventana.Accion(Sub() panel.Visible = False)
                                                  End Sub
             End If
             If panel.Visible AndAlso Not Flotante.Visible Then

@@ -44,7 +44,7 @@ Public Class VentanaExcel
     End Sub
 
     ''' <summary>Una acción del usuario; un error de Excel se muestra como Excel lo hace.</summary>
-    Private Sub Accion(hacer As Action)
+    Friend Sub Accion(hacer As Action)
         Try
             hacer()
         Catch ex As Exception
@@ -114,7 +114,7 @@ Public Class VentanaExcel
             Marcos.Remove(panel)
         Next
         For Each panel In paneles.Except(Marcos.Keys).ToList()
-            Marcos.Add(panel, New MarcoPanel(panel, Me, anfitrion))
+            Marcos.Add(panel, New MarcoPanel(panel, Me))
         Next
     End Sub
 
