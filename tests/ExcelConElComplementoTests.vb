@@ -101,6 +101,7 @@ Public Class ExcelConElComplementoTests
             Dim flotante = Globals.ThisAddIn.ObtenerPanelDeVentanaActiva()
             Assert.Equal(Microsoft.Office.Core.MsoCTPDockPosition.msoCTPDockPositionFloating, flotante.DockPosition)
             Assert.Equal(New Point(120, 80), VentanaActiva(anfitrion).Marcos(flotante).Flotante.Location)
+            Assert.True(flotante.Control.Visible)
             Assert.Equal(120, anfitrion.Aplicacion.CommandBars("MT Sheet Manager").Left)
         End Using
     End Sub

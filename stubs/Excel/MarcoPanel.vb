@@ -75,6 +75,7 @@ Public Class MarcoPanel
     Private Sub Colocar(Optional sender As Object = Nothing, Optional e As EventArgs = Nothing)
         If panel.DockPosition = MsoCTPDockPosition.msoCTPDockPositionFloating Then
             Dock = DockStyle.Fill
+            Visible = True
             If Flotante Is Nothing Then
                 Flotante = New Form() With {.FormBorderStyle = FormBorderStyle.FixedToolWindow, .ShowInTaskbar = False,
                                             .StartPosition = FormStartPosition.Manual, .Text = panel.Title}
