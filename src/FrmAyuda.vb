@@ -9,7 +9,7 @@ Public Class FrmAyuda
         AddHandler SplitContainer1.Panel1.Paint, AddressOf Panel_Paint
         AddHandler SplitContainer1.Panel2.Paint, AddressOf Panel_Paint
 
-        lblVersion.Text = "Versión " & My.Application.Info.Version.Major.ToString & "." & My.Application.Info.Version.MajorRevision.ToString
+        lblVersion.Text = "Versión " & My.Application.Info.Version.Major.ToString & "." & My.Application.Info.Version.Minor.ToString
         Me.Width = My.Settings.FrmAyudaWidth
         Me.Height = My.Settings.FrmAyudaHeigth
 
@@ -38,9 +38,9 @@ Public Class FrmAyuda
     Private Sub Panel_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
         Dim TipoBorde As Integer = 1
         If TipoBorde = 0 Then ' Con bordes negros
-            ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.FromArgb(46, 52, 64), ButtonBorderStyle.Solid)
+            ControlPaint.DrawBorder(e.Graphics, CType(sender, Control).ClientRectangle, Color.FromArgb(46, 52, 64), ButtonBorderStyle.Solid)
         Else ' Con bordes blancos
-            ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.LightGray, ButtonBorderStyle.Solid)
+            ControlPaint.DrawBorder(e.Graphics, CType(sender, Control).ClientRectangle, Color.LightGray, ButtonBorderStyle.Solid)
         End If
     End Sub
     Private Sub TreeView1_NodeMouseClick(sender As Object, e As TreeNodeMouseClickEventArgs) Handles TreeView1.NodeMouseClick

@@ -39,7 +39,7 @@ Module Funciones
         If Result Is Nothing Then
             ' The subkey is created and seeded with the default, then read back, so the next call
             ' finds a stored value.
-            My.Computer.Registry.CurrentUser.CreateSubKey("Software\" & ValorClave & "\" & NombreModulo)
+            My.Computer.Registry.CurrentUser.CreateSubKey("Software\" & ValorClave & "\" & NombreModulo).Close()
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\" & ValorClave & "\" & NombreModulo, NombreValor, ValorDefecto)
             Result = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\" & ValorClave & "\" & NombreModulo, NombreValor, ValorDefecto)
         End If
@@ -56,7 +56,7 @@ Module Funciones
     ''' <param name="ValorAEscribir"></param>
     Public Sub EscribirRegistroData(ValorClave, NombreModulo, NombreValor, ValorAEscribir)
         ' CreateSubKey opens the key if it exists, so this works on both first and later writes.
-        My.Computer.Registry.CurrentUser.CreateSubKey("Software\" & ValorClave & "\" & NombreModulo)
+        My.Computer.Registry.CurrentUser.CreateSubKey("Software\" & ValorClave & "\" & NombreModulo).Close()
         My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\" & ValorClave & "\" & NombreModulo, NombreValor, ValorAEscribir)
     End Sub
 

@@ -90,23 +90,23 @@ Public Class MiPanelControl
 
         If tema = "Gris Oscuro" Then
             colorFondo = Color.FromArgb(102, 102, 102)
-            ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.FromArgb(138, 138, 138), ButtonBorderStyle.Solid)
+            ControlPaint.DrawBorder(e.Graphics, CType(sender, Control).ClientRectangle, Color.FromArgb(138, 138, 138), ButtonBorderStyle.Solid)
             ' DrawNode paints unselected, uncoloured nodes with ColorLetraDefTreeview.
             ColorLetraDefTreeview = Color.White
             TreeView1.ForeColor = ColorLetraDefTreeview
         ElseIf tema = "Negro" Or tema = "Configuración del Sistema (Negro)" Then
             colorFondo = Color.FromArgb(41, 41, 41)
-            ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.FromArgb(87, 87, 87), ButtonBorderStyle.Solid)
+            ControlPaint.DrawBorder(e.Graphics, CType(sender, Control).ClientRectangle, Color.FromArgb(87, 87, 87), ButtonBorderStyle.Solid)
             ColorLetraDefTreeview = Color.White
             TreeView1.ForeColor = ColorLetraDefTreeview
         ElseIf tema = "Multicolor" Then
             colorFondo = Color.FromArgb(240, 240, 240)
-            ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.FromArgb(212, 212, 212), ButtonBorderStyle.Solid)
+            ControlPaint.DrawBorder(e.Graphics, CType(sender, Control).ClientRectangle, Color.FromArgb(212, 212, 212), ButtonBorderStyle.Solid)
             ColorLetraDefTreeview = SystemColors.WindowText
             TreeView1.ForeColor = ColorLetraDefTreeview
         ElseIf tema = "Blanco" Or tema = "Configuración del Sistema (Blanco)" Then
             colorFondo = Color.FromArgb(255, 255, 255)
-            ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.FromArgb(232, 232, 232), ButtonBorderStyle.Solid)
+            ControlPaint.DrawBorder(e.Graphics, CType(sender, Control).ClientRectangle, Color.FromArgb(232, 232, 232), ButtonBorderStyle.Solid)
             ColorLetraDefTreeview = SystemColors.WindowText
             TreeView1.ForeColor = ColorLetraDefTreeview
         End If
@@ -323,7 +323,7 @@ Public Class MiPanelControl
             ' ==========================================================
             ' 3. HOJAS SUELTAS (Las que no están grupadas en ninguna carpeta)
             ' ==========================================================
-            For Each hoja As Excel.Worksheet In libroActual.Sheets
+            For Each hoja As Excel.Worksheet In libroActual.Worksheets
                 ' Omitimos la hoja espía, las hojas ocultas y las hojas que ya grupamos arriba
                 If hoja.Name <> NOMBRE_HOJA_CONFIG And hoja.Visible = Excel.XlSheetVisibility.xlSheetVisible Then
                     If Not hojasAsignadas.Contains(hoja.Name.ToLower()) Then
@@ -459,6 +459,7 @@ Public Class MiPanelControl
                         Funciones.RecargarHojasOnClic = True
                     End If
                 Catch ex As Exception
+                    Funciones.RecargarHojasOnClic = True
                     Debug.WriteLine("Error al activar hoja por clic: " & ex.Message)
                 End Try
             End If
@@ -662,8 +663,8 @@ Public Class MiPanelControl
                 Debug.WriteLine(ex.Message)
             End Try
 
-            ' Iniciamos el arrastre del nodo en el TreeView
-            TreeView1.DoDragDrop(nodo, DragDropEffects.Move)
+            ' Iniciamos el arrastre del nodo en el TreeView; cancelado o soltado fuera del árbol, ningún DragDrop libera la bandera
+            If TreeView1.DoDragDrop(nodo, DragDropEffects.Move) = DragDropEffects.None Then arrastrandoNodo = False
         End If
     End Sub
 
@@ -773,8 +774,8 @@ Public Class MiPanelControl
             Dim hojaConfig As Excel.Worksheet = ObtenerOCrearHojaOculta(libroActual)
             Dim ultimaFilaExcelInicial As Integer = hojaConfig.Cells(hojaConfig.Rows.Count, 1).End(Excel.XlDirection.xlUp).Row
 
-            ' 1. Diccionario temporal en memoria. Clave: nombre de carpeta; Tupla Item1: descripción, Item2: hojas
-            Dim diccionarioGrupos As New Dictionary(Of String, Tuple(Of String, List(Of String)))
+            ' 1. Lista temporal en memoria, en el orden de las filas (dos grupos pueden llamarse igual). Clave: nombre de carpeta; Tupla Item1: descripción, Item2: hojas
+            Dim diccionarioGrupos As New List(Of KeyValuePair(Of String, Tuple(Of String, List(Of String))))
 
             ' 2. Leemos absolutamente todo lo que hay en la hoja de Excel incluyendo la descripción guardada en la columna B
             For fila As Integer = 1 To ultimaFilaExcelInicial
@@ -799,12 +800,13 @@ Public Class MiPanelControl
                     columnaHoja += 1
                 End While
                 ' Guardamos el grupo recuperado con sus hojas intactas
-                diccionarioGrupos.Add(nombreGrupoCelda, Tuple.Create(descripcionVisual, hojasDelGrupo))
+                diccionarioGrupos.Add(New KeyValuePair(Of String, Tuple(Of String, List(Of String)))(nombreGrupoCelda, Tuple.Create(descripcionVisual, hojasDelGrupo)))
             Next
 
-            ' Inyectamos la hoja movida en la estructura de memoria recién modificada
-            If Not String.IsNullOrEmpty(nombreGrupoDestino) AndAlso diccionarioGrupos.ContainsKey(nombreGrupoDestino) Then
-                Dim hojasDelGrupoDestino As List(Of String) = diccionarioGrupos(nombreGrupoDestino).Item2
+            ' Inyectamos la hoja movida en la estructura de memoria recién modificada (en el primer grupo con ese nombre)
+            Dim grupoDestino = diccionarioGrupos.Find(Function(g) g.Key = nombreGrupoDestino)
+            If Not String.IsNullOrEmpty(nombreGrupoDestino) AndAlso grupoDestino.Key IsNot Nothing Then
+                Dim hojasDelGrupoDestino As List(Of String) = grupoDestino.Value.Item2
 
                 ' Si nos llega una hoja de referencia para ubicarla dentro del renglón
                 If Not String.IsNullOrEmpty(nombreHojaReferencia) Then
@@ -1188,7 +1190,7 @@ HojaEncontrada:
 
         ' Verificamos que no sea la única hoja visible del libro para evitar dejar el archivo sin hojas
         Dim totalHojasVisibles As Integer = 0
-        For Each sh As Excel.Worksheet In libroActual.Sheets
+        For Each sh As Excel.Worksheet In libroActual.Worksheets
             If sh.Visible = Excel.XlSheetVisibility.xlSheetVisible Then totalHojasVisibles += 1
         Next
 
@@ -1414,7 +1416,7 @@ HojaEncontrada:
             End If
 
             ' Agregamos las hojas que no estaban en la Hoja Espía
-            For Each hoja As Excel.Worksheet In libroActual.Sheets
+            For Each hoja As Excel.Worksheet In libroActual.Worksheets
                 If hoja.Name <> NOMBRE_HOJA_CONFIG AndAlso Not ordenDeseado.Contains(hoja.Name.ToLower()) Then
                     If String.IsNullOrEmpty(nombreHojaIgnorarAlOrdenar) OrElse hoja.Name.ToLower() <> nombreHojaIgnorarAlOrdenar.ToLower() Then
                         ordenDeseado.Add(hoja.Name.ToLower())
@@ -1430,7 +1432,7 @@ HojaEncontrada:
                 ' moving B gives C, A, B; moving C gives A, B, C. Sheets that are never moved,
                 ' such as ___ConfigTree and the ignored sheet, end up in front of all the others.
                 For Each nombreBuscado As String In ordenDeseado
-                    For Each hoja As Excel.Worksheet In libroActual.Sheets
+                    For Each hoja As Excel.Worksheet In libroActual.Worksheets
                         If hoja.Name.ToLower() = nombreBuscado Then
                             ' Movemos la pestaña de Excel y la mandamos al final del paquete de pestañas:
                             hoja.Move(After:=libroActual.Sheets(libroActual.Sheets.Count))

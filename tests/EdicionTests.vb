@@ -173,6 +173,13 @@ Public Class EdicionTests
         Assert.Equal({"Compras", "De proveedores"}, Fila(2))
         Assert.Equal({"___ConfigTree", "Hoja4", "Hoja3", "Hoja1", "Hoja2", "Hoja5"}, Pestañas())
         Assert.Equal({"Ventas", "Compras", "Hoja3", "Hoja1", "Hoja2", "Hoja5"}, Textos(panel.TreeView1.Nodes(0).Nodes))
+
+        ' Dos grupos con el mismo nombre: la hoja va al primero y el otro queda como estaba.
+        panel = PanelHabilitado("[Hoja1]" & vbLf & "[Hoja2]" & vbLf & "[___ConfigTree] muyoculta" & vbLf & "A1=Ventas" & vbLf &
+                                "A2=Ventas" & vbLf & "B2=Otro" & vbLf & "C2=Hoja1" & vbLf)
+        Soltar(Nodo(panel, "Hoja2"), panel.TreeView1.Nodes(0).Nodes(0))
+        Assert.Equal({"Ventas", Nothing, "Hoja2"}, Fila(1))
+        Assert.Equal({"Ventas", "Otro", "Hoja1"}, Fila(2))
     End Sub
 
     <Fact>

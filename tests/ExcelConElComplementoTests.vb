@@ -75,6 +75,16 @@ Public Class ExcelConElComplementoTests
         Using anfitrion = IniciarExcel()
             ClicEnNodo(PanelActivo().TreeView1.Nodes(0).Nodes(2), MouseButtons.Left)
             Assert.Equal("Hoja3", CType(anfitrion.Aplicacion.ActiveWorkbook.ActiveSheet, Excel.Worksheet).Name)
+
+            ' Una hoja oculta de un grupo no se activa, y el panel sigue recargando al cambiar de hoja en Excel.
+            Dim ruta = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "Oculta.txt")
+            IO.File.WriteAllText(ruta, "[Hoja1]" & vbLf & "[Hoja2]" & vbLf & "[Oculta] oculta" & vbLf & "[___ConfigTree] muyoculta" & vbLf & "A1=Grupo" & vbLf & "C1=Oculta" & vbLf)
+            anfitrion.Abrir(ruta)
+            Procesar()
+            Dim panel = PanelActivo()
+            ClicEnNodo(Nodo(panel, "Oculta"), MouseButtons.Left)
+            CType(anfitrion.Aplicacion.ActiveWorkbook.Sheets("Hoja2"), Excel.Worksheet).Activate()
+            Assert.Equal("Hoja2", panel.TreeView1.SelectedNode.Text)
         End Using
     End Sub
 

@@ -208,6 +208,13 @@ Namespace Microsoft.Office.Interop.Excel
         Public ReadOnly Property Sheets As Sheets
         Public ReadOnly Property Windows As Windows
 
+        ''' <summary>Las hojas de cálculo del libro: aquí todas sus hojas lo son.</summary>
+        Public ReadOnly Property Worksheets As Sheets
+            Get
+                Return Sheets
+            End Get
+        End Property
+
         Public Property ActiveSheet As Object
             Get
                 Return hojaActiva
@@ -429,7 +436,9 @@ Namespace Microsoft.Office.Interop.Excel
             Return New Range(Me, fila, columna, fila, columna)
         End Function
 
+        ''' <summary>Como en Excel, una hoja oculta no se activa.</summary>
         Public Sub Activate()
+            If visibilidad <> XlSheetVisibility.xlSheetVisible Then Throw New COMException("No se puede activar una hoja oculta.")
             Parent.Activar(Me)
         End Sub
 
