@@ -149,18 +149,18 @@ Module Funciones
     Public Function ObtenerTemaOffice() As String
         ' Only the Office 16.0 settings path is read.
         Dim LlaveOfficeTheme As String = "Software\Microsoft\Office\16.0\Common" ' Ruta API de HKEY_CURRENT_USER
-        Dim ValorTona As String = "UI Theme"  ' Nombre de la clave del registro
+        Dim ValorTema As String = "UI Theme"  ' Nombre de la clave del registro
 
         Try
             ' Abre la clave de registro en modo de solo lectura
             Using localKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(LlaveOfficeTheme)
-                If localKey IsNot Nothing AndAlso localKey.GetValue(ValorTona) IsNot Nothing Then
+                If localKey IsNot Nothing AndAlso localKey.GetValue(ValorTema) IsNot Nothing Then
 
                     ' Convertir el valor del registro (que es un Entero/DWORD) a Integer
-                    Dim TonaInt As Integer = Convert.ToInt32(localKey.GetValue(ValorTona))
+                    Dim TemaInt As Integer = Convert.ToInt32(localKey.GetValue(ValorTema))
 
                     ' Mapeo de valores de UI Theme (se pueden simplificar los códigos que representan el mismo color)
-                    Select Case TonaInt
+                    Select Case TemaInt
                         ' Codes 0 and 7 both map to the same colourful theme.
                         Case 0, 7
                             Return "Multicolor"
@@ -191,8 +191,8 @@ Module Funciones
     Private Function ObtenerTemaPorDefectoDelSistema() As String
 
         Try
-            Dim RegistroToma As String = "Software\Microsoft\Windows\CurrentVersion\Themes\Personalize"
-            Using localKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(RegistroToma)
+            Dim RegistroTema As String = "Software\Microsoft\Windows\CurrentVersion\Themes\Personalize"
+            Using localKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(RegistroTema)
                 If localKey IsNot Nothing AndAlso localKey.GetValue("AppsUseLightTheme") IsNot Nothing Then
                     Dim UseLightTheme As Integer = Convert.ToInt32(localKey.GetValue("AppsUseLightTheme"))
                     ' Only 1 means light. Any other stored value is reported as dark.
