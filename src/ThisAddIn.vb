@@ -10,7 +10,7 @@ Partial Public NotInheritable Class ThisAddIn
     Private WithEvents ExcelCommandBars As Microsoft.Office.Core.CommandBars
 
     ' Resolvemos el problema de clases múltiples de Microsoft.Office.Tools.Excel/Application.
-    Public travelPanes As New Dictionary(Of Integer, Microsoft.Office.Tools.CustomTaskPane)()
+    Public panelesPorVentana As New Dictionary(Of Integer, Microsoft.Office.Tools.CustomTaskPane)()
 
     Private ReadOnly frmLicenciaUso As New ExcelAddIn1.frmLicenciaUso
     Private ReadOnly formActivacion As New ExcelAddIn1.FrmActivacion
@@ -119,7 +119,7 @@ Partial Public NotInheritable Class ThisAddIn
             ' Panes are keyed by window handle, not by workbook, so each Excel window gets its own
             ' pane. This check keeps a second call for the same window, such as NewWorkbook
             ' followed by WindowActivate logic, from adding a duplicate.
-            If Not travelPanes.ContainsKey(hwnd) Then
+            If Not panelesPorVentana.ContainsKey(hwnd) Then
                 Dim nuevoControl As New MiPanelControl()
                 Dim nuevoPanel As Microsoft.Office.Tools.CustomTaskPane = Me.CustomTaskPanes.Add(nuevoControl, "MT Sheet Manager", Wn)
 
@@ -172,7 +172,7 @@ Partial Public NotInheritable Class ThisAddIn
 
                 ' The pane is registered only after all setup above succeeds. An exception leaves
                 ' the window unregistered, so a later call for it tries again.
-                travelPanes.Add(hwnd, nuevoPanel)
+                panelesPorVentana.Add(hwnd, nuevoPanel)
             End If
         Catch ex As Exception
             System.Diagnostics.Debug.WriteLine("Error al crear y restaurar panel: " & ex.Message)
@@ -188,8 +188,8 @@ Partial Public NotInheritable Class ThisAddIn
             Dim ventanaActual As Microsoft.Office.Interop.Excel.Window = Application.ActiveWindow
             If ventanaActual IsNot Nothing Then
                 Dim hwnd As Integer = ventanaActual.Hwnd
-                If travelPanes.ContainsKey(hwnd) Then
-                    Return travelPanes(hwnd)
+                If panelesPorVentana.ContainsKey(hwnd) Then
+                    Return panelesPorVentana(hwnd)
                 End If
             End If
         Catch ex As System.Runtime.InteropServices.COMException
@@ -201,14 +201,14 @@ Partial Public NotInheritable Class ThisAddIn
     Private Sub Application_WorkbookBeforeClose(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByRef Cancel As Boolean) Handles Application.WorkbookBeforeClose
         Try
             ' This loops over the workbook's windows rather than the dictionary, so removing
-            ' entries from travelPanes inside the loop is allowed. Cancel is never set, so this
+            ' entries from panelesPorVentana inside the loop is allowed. Cancel is never set, so this
             ' handler does not block the close.
             For Each ventana As Microsoft.Office.Interop.Excel.Window In Wb.Windows
                 Dim hwnd As Integer = ventana.Hwnd
-                If travelPanes.ContainsKey(hwnd) Then
-                    Dim panel = travelPanes(hwnd)
+                If panelesPorVentana.ContainsKey(hwnd) Then
+                    Dim panel = panelesPorVentana(hwnd)
                     CustomTaskPanes.Remove(panel)
-                    travelPanes.Remove(hwnd)
+                    panelesPorVentana.Remove(hwnd)
 
                 End If
             Next
@@ -254,7 +254,7 @@ Partial Public NotInheritable Class ThisAddIn
 
                 ' Exit For stops at the first pane bound to this workbook. If a workbook has
                 ' several windows, only one of its panes receives the tab-order sync.
-                For Each par As KeyValuePair(Of Integer, Microsoft.Office.Tools.CustomTaskPane) In travelPanes
+                For Each par As KeyValuePair(Of Integer, Microsoft.Office.Tools.CustomTaskPane) In panelesPorVentana
                     Dim panel = par.Value
                     If panel IsNot Nothing AndAlso panel.Control IsNot Nothing Then
                         Dim micontrol = CType(panel.Control, MiPanelControl)
@@ -272,10 +272,10 @@ Partial Public NotInheritable Class ThisAddIn
                 System.Threading.Tasks.Task.Delay(150).ContinueWith(
     Sub()
         ' Usar el hilo de la interfaz principal (Main Thread) del Panel
-        Dim hiloInterfaz = Globals.ThisAddIn.CustomTaskPanes.Item(0).Control
-        hiloInterfaz.BeginInvoke(
+        Dim controlDeInterfaz = Globals.ThisAddIn.CustomTaskPanes.Item(0).Control
+        controlDeInterfaz.BeginInvoke(
                         Sub()
-                            For Each par As KeyValuePair(Of Integer, Microsoft.Office.Tools.CustomTaskPane) In travelPanes
+                            For Each par As KeyValuePair(Of Integer, Microsoft.Office.Tools.CustomTaskPane) In panelesPorVentana
                                 Dim panel = par.Value
                                 If panel IsNot Nothing AndAlso panel.Control IsNot Nothing Then
                                     Dim micontrol = CType(panel.Control, MiPanelControl)
@@ -339,7 +339,7 @@ Partial Public NotInheritable Class ThisAddIn
         Try
             If Wb IsNot Nothing Then
                 ' Only the first pane bound to Wb is refreshed.
-                For Each par As KeyValuePair(Of Integer, Microsoft.Office.Tools.CustomTaskPane) In travelPanes
+                For Each par As KeyValuePair(Of Integer, Microsoft.Office.Tools.CustomTaskPane) In panelesPorVentana
                     Dim panel = par.Value
                     If panel IsNot Nothing AndAlso panel.Control IsNot Nothing Then
                         Dim mipaneldoc As MiPanelControl = CType(panel.Control, MiPanelControl)
