@@ -121,18 +121,17 @@ Partial Public NotInheritable Class ThisAddIn
             ' followed by WindowActivate logic, from adding a duplicate.
             If Not panelesPorVentana.ContainsKey(hwnd) Then
                 Dim nuevoControl As New MiPanelControl()
-                Dim nuevoPanel As Microsoft.Office.Tools.CustomTaskPane = Me.CustomTaskPanes.Add(nuevoControl, "MT Sheet Manager", Wn)
+                Dim nuevoPanel As Microsoft.Office.Tools.CustomTaskPane = Me.CustomTaskPanes.Add(nuevoControl, APP_NAME_STR, Wn)
 
                 ' EL BUFFER DE GEOMETRÍA
                 nuevoPanel.DockPosition = CType(My.Settings.TaskPaneDockPosition, Microsoft.Office.Core.MsoCTPDockPosition)
 
                 If nuevoPanel.DockPosition = Microsoft.Office.Core.MsoCTPDockPosition.msoCTPDockPositionFloating Then
                     Try
-                        ' The floating command bar is looked up by the pane title, so this string
-                        ' must stay identical to the title passed to CustomTaskPanes.Add. If the
-                        ' lookup fails it is only logged, and the width and height are still
-                        ' restored.
-                        Dim taskPaneBar = Application.CommandBars("MT Sheet Manager")
+                        ' The floating command bar is looked up by the pane title, the same
+                        ' APP_NAME_STR passed to CustomTaskPanes.Add. If the lookup fails it is
+                        ' only logged, and the width and height are still restored.
+                        Dim taskPaneBar = Application.CommandBars(APP_NAME_STR)
                         If taskPaneBar IsNot Nothing Then
                             taskPaneBar.Left = My.Settings.TaskPaneFloatingLeft
                             taskPaneBar.Top = My.Settings.TaskPaneFloatingTop
