@@ -23,7 +23,7 @@ Public Class MiPanelControl
     ''' Password passed to every Protect and Unprotect of the config sheet. A workbook protected
     ''' with one value cannot be unprotected with another.
     ''' </summary>
-    Private Const SEC_HOJA_CONFIG As String = "%~?qeC.c?jWJT5H}"
+    Private Const CLAVE_HOJA_CONFIG As String = "%~?qeC.c?jWJT5H}"
 
 
     ''' <summary>
@@ -536,7 +536,7 @@ Public Class MiPanelControl
             ExHojaEspia = CType(Wb.Sheets(NOMBRE_HOJA_CONFIG), Excel.Worksheet)
             ' UserInterfaceOnly is not stored with the workbook, so it is applied again on every
             ' fetch. It lets this code write cells while the sheet stays locked for the user.
-            ExHojaEspia.Protect(SEC_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
+            ExHojaEspia.Protect(CLAVE_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
             Return ExHojaEspia
 
         Catch
@@ -547,7 +547,7 @@ Public Class MiPanelControl
             ' xlSheetVeryHidden keeps the sheet out of Excel's Unhide dialog; only code can show
             ' it again.
             ExHojaEspia.Visible = Excel.XlSheetVisibility.xlSheetVeryHidden
-            ExHojaEspia.Protect(SEC_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
+            ExHojaEspia.Protect(CLAVE_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
             Return ExHojaEspia
         End Try
     End Function
@@ -572,7 +572,7 @@ Public Class MiPanelControl
 
                 Dim buscandoHueco As Boolean = True
                 Dim hojasGrupoActual As New List(Of String)
-                Dim eraLaHojaDragged As Boolean = False
+                Dim conteniaLaHoja As Boolean = False
 
                 While buscandoHueco
                     Dim valorCelda As Object = rangoCelda.Value
@@ -583,14 +583,14 @@ Public Class MiPanelControl
                         If nombreHojaCelda.ToLower() <> nombreHoja.ToLower() Then
                             hojasGrupoActual.Add(nombreHojaCelda)
                         Else
-                            eraLaHojaDragged = True
+                            conteniaLaHoja = True
                         End If
                         columnaHojaReferencia += 1
                         rangoCelda = CType(hojaConfig.Cells(fila, columnaHojaReferencia), Excel.Range)
                     End If
                 End While
 
-                If eraLaHojaDragged Then
+                If conteniaLaHoja Then
                     ' Limpiamos la fila desde la columna C en adelante hasta la última celda usada de la fila
                     Dim rangoABorrar As Excel.Range = CType(hojaConfig.Range(hojaConfig.Cells(fila, 3), hojaConfig.Cells(fila, hojaConfig.Columns.Count).End(Excel.XlDirection.xlToLeft)), Excel.Range)
                     rangoABorrar.ClearContents()
@@ -775,7 +775,7 @@ Public Class MiPanelControl
             Dim ultimaFilaExcelInicial As Integer = hojaConfig.Cells(hojaConfig.Rows.Count, 1).End(Excel.XlDirection.xlUp).Row
 
             ' 1. Lista temporal en memoria, en el orden de las filas (dos grupos pueden llamarse igual). Clave: nombre de carpeta; Tupla Item1: descripción, Item2: hojas
-            Dim diccionarioGrupos As New List(Of KeyValuePair(Of String, Tuple(Of String, List(Of String))))
+            Dim listaGrupos As New List(Of KeyValuePair(Of String, Tuple(Of String, List(Of String))))
 
             ' 2. Leemos absolutamente todo lo que hay en la hoja de Excel incluyendo la descripción guardada en la columna B
             For fila As Integer = 1 To ultimaFilaExcelInicial
@@ -800,11 +800,11 @@ Public Class MiPanelControl
                     columnaHoja += 1
                 End While
                 ' Guardamos el grupo recuperado con sus hojas intactas
-                diccionarioGrupos.Add(New KeyValuePair(Of String, Tuple(Of String, List(Of String)))(nombreGrupoCelda, Tuple.Create(descripcionVisual, hojasDelGrupo)))
+                listaGrupos.Add(New KeyValuePair(Of String, Tuple(Of String, List(Of String)))(nombreGrupoCelda, Tuple.Create(descripcionVisual, hojasDelGrupo)))
             Next
 
             ' Inyectamos la hoja movida en la estructura de memoria recién modificada (en el primer grupo con ese nombre)
-            Dim grupoDestino = diccionarioGrupos.Find(Function(g) g.Key = nombreGrupoDestino)
+            Dim grupoDestino = listaGrupos.Find(Function(g) g.Key = nombreGrupoDestino)
             If Not String.IsNullOrEmpty(nombreGrupoDestino) AndAlso grupoDestino.Key IsNot Nothing Then
                 Dim hojasDelGrupoDestino As List(Of String) = grupoDestino.Value.Item2
 
@@ -843,7 +843,7 @@ Public Class MiPanelControl
 
             ' 4. ESCRIBIMOS TODA LA ESTRUCTURA PARTIENDO DE LA FILA 1 CON LA DESCRIPCIÓN INCLUIDA
             Dim filaRedibujo As Integer = 1
-            For Each kvp As KeyValuePair(Of String, Tuple(Of String, List(Of String))) In diccionarioGrupos
+            For Each kvp As KeyValuePair(Of String, Tuple(Of String, List(Of String))) In listaGrupos
 
                 ' A. Forzamos y escribimos el nombre del grupo como TEXTO en la Columna A
                 hojaConfig.Cells(filaRedibujo, 1).Value = "'" & kvp.Key
@@ -860,8 +860,8 @@ Public Class MiPanelControl
                 ' C. Escribimos los nombres de las hojas del grupo (Item2)
                 ' colocándolos de forma consecutiva a partir de la columna C
                 Dim columnaRedibujo As Integer = 3
-                For Each nombreCont As String In kvp.Value.Item2
-                    hojaConfig.Cells(filaRedibujo, columnaRedibujo).Value = nombreCont
+                For Each nombreHojaDelGrupo As String In kvp.Value.Item2
+                    hojaConfig.Cells(filaRedibujo, columnaRedibujo).Value = nombreHojaDelGrupo
                     columnaRedibujo += 1
                 Next
 
@@ -939,7 +939,7 @@ Public Class MiPanelControl
                 libroActual.Application.ScreenUpdating = False
 
                 ' LIBERAMOS LA PROTECCIÓN PARA PODER MODIFICAR LAS CELDAS
-                CType(hojaConfig, Excel._Worksheet).Unprotect(SEC_HOJA_CONFIG)
+                CType(hojaConfig, Excel._Worksheet).Unprotect(CLAVE_HOJA_CONFIG)
 
                 Dim ultimaFila As Integer = hojaConfig.Cells(hojaConfig.Rows.Count, 1).End(Excel.XlDirection.xlUp).Row
                 Dim rangoBorrado As Excel.Range = Nothing
@@ -972,7 +972,7 @@ HojaEncontrada:
         Finally
             ' Garantizamos que, esté lo que esté ocurriendo, la hoja vuelva a quedar protegida
             If libroActual IsNot Nothing AndAlso hojaConfig IsNot Nothing Then
-                CType(hojaConfig, Excel._Worksheet).Protect(SEC_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
+                CType(hojaConfig, Excel._Worksheet).Protect(CLAVE_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
 
                 ' Reactivamos actualizaciones
                 libroActual.Application.EnableEvents = True
@@ -1675,18 +1675,18 @@ HojaEncontrada:
         Try
             If TreeView1.Nodes.Count > 0 Then
                 Dim raiz As TreeNode = TreeView1.Nodes(0)
-                Dim haylaCarpetas As Boolean = False
+                Dim hayCarpetas As Boolean = False
 
                 ' Recorremos los nodos superiores de la raíz buscando algún GRUPO
                 For Each nodo As TreeNode In raiz.Nodes
                     If nodo.Name.StartsWith("GRUPO_") Then
-                        haylaCarpetas = True
+                        hayCarpetas = True
                         Exit For
                     End If
                 Next
 
                 ' "Delete all" is offered only when there is at least one group.
-                ItemEliminarTodasLasCarpetas.Visible = haylaCarpetas
+                ItemEliminarTodasLasCarpetas.Visible = hayCarpetas
             Else
                 ItemEliminarTodasLasCarpetas.Visible = False
             End If
@@ -1835,8 +1835,8 @@ HojaEncontrada:
         ' 4. CASO A: EL NODO ESTÁ SELECCIONADO (Resaltado manual)
         If (e.State And TreeNodeStates.Selected) = TreeNodeStates.Selected Then
             ' Pintamos el rectángulo de fondo con nuestro SolidBrush personalizado
-            Using bgPp As New SolidBrush(colorResaltado)
-                e.Graphics.FillRectangle(bgPp, rectTexto)
+            Using pincelFondo As New SolidBrush(colorResaltado)
+                e.Graphics.FillRectangle(pincelFondo, rectTexto)
             End Using
 
             ' Dibujamos el texto: si es carpeta, con el color de la carpeta;
