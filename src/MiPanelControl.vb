@@ -592,7 +592,7 @@ Public Class MiPanelControl
 
                 If conteniaLaHoja Then
                     ' Limpiamos la fila desde la columna C en adelante hasta la última celda usada de la fila
-                    Dim rangoABorrar As Excel.Range = CType(hojaConfig.Range(hojaConfig.Cells(fila, 3), hojaConfig.Cells(fila, hojaConfig.Columns.Count).End(Excel.XlDirection.xlToLeft)), Excel.Range)
+                    Dim rangoABorrar As Excel.Range = hojaConfig.Range(hojaConfig.Cells(fila, 3), hojaConfig.Cells(fila, hojaConfig.Columns.Count).End(Excel.XlDirection.xlToLeft))
                     rangoABorrar.ClearContents()
 
                     ' Re-escribimos las celdas consecutivamente sin dejar huecos
@@ -656,7 +656,7 @@ Public Class MiPanelControl
                         Dim hojaObjetivo As Excel.Worksheet = libroActual.Sheets(nombreHoja)
                         ' Select(True) replaces the current sheet selection with the dragged
                         ' sheet.
-                        CType(hojaObjetivo, Excel._Worksheet).Select(True)
+                        hojaObjetivo.Select(True)
                     End If
                 End If
             Catch ex As Exception
@@ -835,7 +835,7 @@ Public Class MiPanelControl
             End If
 
             ' 3. LIMPIAMOS LAS FILAS USADAS ANTES DE ESCRIBIR PARA QUITAR HUECOS O BASURA
-            Dim rangoLimpieza As Excel.Range = CType(hojaConfig.Range("A1", hojaConfig.Cells(hojaConfig.Rows.Count, hojaConfig.Columns.Count)), Excel.Range)
+            Dim rangoLimpieza As Excel.Range = hojaConfig.Range("A1", hojaConfig.Cells(hojaConfig.Rows.Count, hojaConfig.Columns.Count))
             ' Clearing the whole sheet and rewriting it from row 1 drops empty rows, rows with no
             ' name in column A and anything else on the sheet. It also renumbers every group, so
             ' GRUPO_ node names change on the next reload.
@@ -939,7 +939,7 @@ Public Class MiPanelControl
                 libroActual.Application.ScreenUpdating = False
 
                 ' LIBERAMOS LA PROTECCIÓN PARA PODER MODIFICAR LAS CELDAS
-                CType(hojaConfig, Excel._Worksheet).Unprotect(CLAVE_HOJA_CONFIG)
+                hojaConfig.Unprotect(CLAVE_HOJA_CONFIG)
 
                 Dim ultimaFila As Integer = hojaConfig.Cells(hojaConfig.Rows.Count, 1).End(Excel.XlDirection.xlUp).Row
                 Dim rangoBorrado As Excel.Range = Nothing
@@ -972,7 +972,7 @@ HojaEncontrada:
         Finally
             ' Garantizamos que, esté lo que esté ocurriendo, la hoja vuelva a quedar protegida
             If libroActual IsNot Nothing AndAlso hojaConfig IsNot Nothing Then
-                CType(hojaConfig, Excel._Worksheet).Protect(CLAVE_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
+                hojaConfig.Protect(CLAVE_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
 
                 ' Reactivamos actualizaciones
                 libroActual.Application.EnableEvents = True
@@ -1313,7 +1313,7 @@ HojaEncontrada:
                         ' The floor of 3 keeps the group name and description out of the cleared
                         ' range.
                         If ultimoColRef < 3 Then ultimoColRef = 3
-                        Dim rangoBorre As Excel.Range = CType(hojaConfig.Range(hojaConfig.Cells(fila, 3), hojaConfig.Cells(fila, ultimoColRef)), Excel.Range)
+                        Dim rangoBorre As Excel.Range = hojaConfig.Range(hojaConfig.Cells(fila, 3), hojaConfig.Cells(fila, ultimoColRef))
                         rangoBorre.ClearContents()
 
                         ' Inyectamos los nombres actualizados y en el orden exacto
@@ -1649,7 +1649,7 @@ HojaEncontrada:
 
                 ' 2. Vaciamos por completo el contenido de las celdas en la hoja espía
                 Dim hojaConfig As Excel.Worksheet = ObtenerOCrearHojaOculta(libroActual)
-                Dim rangoCompleto As Excel.Range = CType(hojaConfig.Range("A1", hojaConfig.Cells(hojaConfig.Rows.Count, hojaConfig.Columns.Count)), Excel.Range)
+                Dim rangoCompleto As Excel.Range = hojaConfig.Range("A1", hojaConfig.Cells(hojaConfig.Rows.Count, hojaConfig.Columns.Count))
                 rangoCompleto.ClearContents()
 
                 ' 3. Ordenamos a Excel reacomodar las pestañas físicas

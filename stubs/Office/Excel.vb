@@ -330,16 +330,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
     End Class
 
-    Public Interface _Worksheet
-        Sub [Select](Optional Replace As Object = Nothing)
-        Sub Protect(Optional Password As Object = Nothing, Optional UserInterfaceOnly As Object = Nothing,
-                    Optional AllowFormattingCells As Object = Nothing, Optional AllowSorting As Object = Nothing)
-        Sub Unprotect(Optional Password As Object = Nothing)
-    End Interface
-
     Public Class Worksheet
-        Implements _Worksheet
-
         Public Const FILAS As Integer = 1048576
         Public Const COLUMNAS As Integer = 16384
 
@@ -442,19 +433,19 @@ Namespace Microsoft.Office.Interop.Excel
             Parent.Activar(Me)
         End Sub
 
-        Public Sub [Select](Optional Replace As Object = Nothing) Implements _Worksheet.Select
+        Public Sub [Select](Optional Replace As Object = Nothing)
             Parent.Activar(Me)
         End Sub
 
         Public Sub Protect(Optional Password As Object = Nothing, Optional UserInterfaceOnly As Object = Nothing,
-                           Optional AllowFormattingCells As Object = Nothing, Optional AllowSorting As Object = Nothing) Implements _Worksheet.Protect
+                           Optional AllowFormattingCells As Object = Nothing, Optional AllowSorting As Object = Nothing)
             Dim nueva As String = If(Password Is Nothing, "", CStr(Password))
             If clave IsNot Nothing AndAlso clave <> nueva Then Throw New COMException("La contraseña no es correcta.")
             clave = nueva
             soloInterfaz = UserInterfaceOnly IsNot Nothing AndAlso CBool(UserInterfaceOnly)
         End Sub
 
-        Public Sub Unprotect(Optional Password As Object = Nothing) Implements _Worksheet.Unprotect
+        Public Sub Unprotect(Optional Password As Object = Nothing)
             If clave IsNot Nothing AndAlso clave <> If(Password Is Nothing, "", CStr(Password)) Then
                 Throw New COMException("La contraseña no es correcta.")
             End If
