@@ -39,12 +39,10 @@ Public Class FrmAcerca
         End If
 
         ' All four update labels share one flag, so they always show or hide together.
-        Dim visibilidadLbLAct As Boolean = False
-        If ExisteActualizacion Then visibilidadLbLAct = True
-        LblActualizar1.Visible = visibilidadLbLAct
-        LblActualizar2.Visible = visibilidadLbLAct
-        LblActualizar3.Visible = visibilidadLbLAct
-        LblActualizar4.Visible = visibilidadLbLAct
+        LblActualizar1.Visible = ExisteActualizacion
+        LblActualizar2.Visible = ExisteActualizacion
+        LblActualizar3.Visible = ExisteActualizacion
+        LblActualizar4.Visible = ExisteActualizacion
     End Sub
 
     Private Sub LblActualizar4_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LblActualizar4.LinkClicked
