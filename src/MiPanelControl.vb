@@ -11,7 +11,7 @@ Imports System.Windows.Forms ' Necesario para Control.Invoke y . .   BeginInvoke
 ''' </summary>
 Public Class MiPanelControl
 
-    ' 1. Referencia al libro de Excel que estamos usando
+    ' Referencia al libro de Excel que estamos usando
     Private libroActual As Excel.Workbook
     ''' <summary>
     ''' Every lookup of the config sheet goes by this name. Each row holds the group name in column

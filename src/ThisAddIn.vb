@@ -78,7 +78,7 @@ Partial Public NotInheritable Class ThisAddIn
 
 #Region "Gestión Aislada de Paneles (CTP)"
 
-    ' 1. Instanciar automáticamente en Ventanas Nuevas
+    ' Instanciar automáticamente en Ventanas Nuevas
     Private Sub Application_NewWorkbook(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook) Handles Application.NewWorkbook
         Dim ventanaActual As Microsoft.Office.Interop.Excel.Window = Application.ActiveWindow
         ' A pane is created only when the active window belongs to the new workbook. Otherwise
@@ -101,7 +101,7 @@ Partial Public NotInheritable Class ThisAddIn
         End If
     End Sub
 
-    ' 2. Sincronizar la Cinta de opciones al cambiar de ventana
+    ' Sincronizar la Cinta de opciones al cambiar de ventana
     Private Sub Application_WindowActivate(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByVal Wn As Microsoft.Office.Interop.Excel.Window) Handles Application.WindowActivate
         ' If the active window has no registered pane, the ribbon button keeps its previous state.
         Dim panelActivo = ObtenerPanelDeVentanaActiva()
@@ -333,7 +333,7 @@ Partial Public NotInheritable Class ThisAddIn
         End Try
     End Sub
 
-    ' 3. MOTOR DE SINCRONIZACIÓN (SINGULAR)
+    ' MOTOR DE SINCRONIZACIÓN (SINGULAR)
     Private Sub ActualizarPanelDeLibroEspecifico(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook)
         Try
             If Wb IsNot Nothing Then

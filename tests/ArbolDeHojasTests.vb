@@ -1,4 +1,4 @@
-' J4 (árbol de hojas) y J16 (orden de pestañas), por MiPanelControl como lo usa el complemento.
+' El árbol de hojas y el orden de las pestañas, por MiPanelControl como lo usa el complemento.
 Public Class ArbolDeHojasTests
 
     ''' <summary>

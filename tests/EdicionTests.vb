@@ -1,4 +1,4 @@
-' J6 a J15: los trabajos de edición del panel, detrás de la comprobación de licencia, en el Excel sustituto.
+' Los trabajos de edición del panel, detrás de la comprobación de licencia, en el Excel sustituto.
 Imports System.Runtime.InteropServices
 
 Public Class EdicionTests

@@ -1,4 +1,5 @@
-' J1, J2, J3, J5, J17 y J18: el complemento cargado en el Excel sustituto, usado como lo usa el usuario.
+' El arranque, la cinta, un panel por ventana, el clic en una hoja, la geometría y el tema del panel: el
+' complemento cargado en el Excel sustituto, usado como lo usa el usuario.
 Imports Microsoft.Win32
 
 Public Class ExcelConElComplementoTests

@@ -1,4 +1,4 @@
-' J1 (la parte de la licencia del arranque) y J19 a J24: los diálogos de licencia como los encuentra el
+' La parte de la licencia del arranque, Acerca de, la ayuda y los diálogos de licencia como los encuentra el
 ' usuario, con el servidor de licencias sustituto o con uno propio de la prueba en esta máquina.
 Imports Microsoft.Win32
 
