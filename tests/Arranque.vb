@@ -1,6 +1,5 @@
 ' Lo que comparten las pruebas: el Excel sustituto arrancado con su propio código de carga, en el HOME
 ' propio de pruebas.runsettings, y las respuestas a los cuadros de diálogo.
-Imports System.Reflection
 
 Friend Module Arranque
 

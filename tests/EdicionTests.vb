@@ -1,5 +1,4 @@
 ' Los trabajos de edición del panel, detrás de la comprobación de licencia, en el Excel sustituto.
-Imports System.Runtime.InteropServices
 
 Public Class EdicionTests
     Implements IDisposable

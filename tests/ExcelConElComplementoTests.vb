@@ -1,6 +1,5 @@
 ' El arranque, la cinta, un panel por ventana, el clic en una hoja, la geometría y el tema del panel: el
 ' complemento cargado en el Excel sustituto, usado como lo usa el usuario.
-Imports Microsoft.Win32
 
 Public Class ExcelConElComplementoTests
 

@@ -1,6 +1,5 @@
 ' La parte de la licencia del arranque, Acerca de, la ayuda y los diálogos de licencia como los encuentra el
 ' usuario, con el servidor de licencias sustituto o con uno propio de la prueba en esta máquina.
-Imports Microsoft.Win32
 
 Public Class LicenciaTests
     Implements IDisposable

@@ -9,10 +9,6 @@
 '   A1=valor            una celda de la hoja anterior, con su texto
 '   Las líneas vacías y las que empiezan con # no cuentan. Ejemplo: una hoja ___ConfigTree muyoculta con
 '   A1=Ventas, B1=Descripción, C1=Hoja1 es un libro con el grupo Ventas que contiene Hoja1.
-Imports System.Configuration
-Imports System.Reflection
-Imports System.Text.RegularExpressions
-Imports Microsoft.VisualStudio.Tools.Applications.Runtime
 
 Public Module Programa
     <STAThread>

@@ -1,6 +1,5 @@
 ' Stand-in for the licence server, not the real one: it answers the add-in's licence calls on loopback
 ' and always refuses (no code activates, no licence is transferred, the status is "not activated").
-Imports System.Net
 
 ''' <summary>Un servidor HTTP en esta máquina que contesta cada página con lo que diga responder.</summary>
 Public Class ServidorLocal

@@ -1,6 +1,5 @@
 ' Stand-in for Excel's object model (Microsoft.Office.Interop.Excel), not the real library: workbooks,
 ' sheets and cells live in memory and behave as Excel does for the members the add-in calls.
-Imports System.Runtime.InteropServices
 
 Namespace Microsoft.Office.Interop.Excel
 

@@ -1,8 +1,5 @@
 ' Stand-in for the VSTO ribbon classes (Microsoft.Office.Tools.Ribbon), not the real ones: the ribbon
 ' designer's objects, each RibbonBase class of the add-in created once, and the toggle button's state.
-Imports System.ComponentModel
-Imports System.Drawing
-Imports System.Reflection
 
 Namespace Microsoft.Office.Tools.Ribbon
 

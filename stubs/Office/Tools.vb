@@ -1,8 +1,6 @@
 ' Stand-in for the VSTO runtime (Microsoft.Office.Tools, Microsoft.Office.Tools.Excel and
 ' Microsoft.VisualStudio.Tools.Applications.Runtime), not the real one: the add-in's life cycle as Office
 ' drives it, and the custom task panes that Office shows beside each Excel window.
-Imports System.Windows.Forms
-Imports Microsoft.Office.Core
 
 Namespace Microsoft.VisualStudio.Tools.Applications.Runtime
 

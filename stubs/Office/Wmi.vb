@@ -3,8 +3,6 @@
 ' sent: SELECT * FROM clase, and ASSOCIATORS OF {clase.DeviceID="..."} WHERE AssocClass = asociación.
 ' It lives in the global namespace, so an unqualified GetObject binds to it, and it also creates Windows'
 ' ProgramFilesDir value ("C:\Program Files") when it is missing.
-Imports System.Text.RegularExpressions
-Imports Microsoft.Win32
 
 Public Module Wmi
     Public Function GetObject(Optional PathName As String = Nothing, Optional [Class] As String = Nothing) As Object
